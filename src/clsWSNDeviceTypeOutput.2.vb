@@ -1,0 +1,6 @@
+''' <summary>
+''' Handler created for clsEnum.Wirelessoutput by both factory functions.
+''' </summary>
+Class clsWSNDeviceTypeOutput
+	Implements _IParamType
+End Class
