@@ -1,3 +1,7 @@
+''' <summary>
+''' Plain data holder for one programmable item, with no validation or defaults beyond type
+''' defaults.
+''' </summary>
 <System.Runtime.InteropServices.ProgId("clsPItem_NET.clsPItem")> _
 Public Class clsPItem
     Public Key As String
@@ -10,6 +14,10 @@ Public Class clsPItem
     Public offset As Integer
 End Class
 
+''' <summary>
+''' Wraps a VB Collection created in the constructor, so enumeration yields items in insertion
+''' order.
+''' </summary>
 <System.Runtime.InteropServices.ProgId("clsPItems_NET.clsPItems")> _
 Public Class clsPItems
     Implements System.Collections.IEnumerable
@@ -111,6 +119,10 @@ ErrorHandler:
         End Get
     End Property
 
+    ''' <summary>
+    ''' The collection always exists after construction, so an empty list returns 0 rather than
+    ''' failing.
+    ''' </summary>
     Public ReadOnly Property Count() As Integer
         Get
             Count = mCol.Count
@@ -118,7 +130,7 @@ ErrorHandler:
     End Property
 
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-
+        GetEnumerator = mCol.GetEnumerator
     End Function
 
     Public Sub Remove(ByRef IndexKey As Object)

@@ -1,5 +1,8 @@
 Imports Microsoft.VisualBasic.Compatibility
 
+''' <summary>
+''' Data holder for one parameter. Value is typed Object so it can hold any parameter type.
+''' </summary>
 <System.Runtime.InteropServices.ProgId("clsPParam_NET.clsPParam")> _
 Public Class clsPParam
     Public Name As String
@@ -15,6 +18,10 @@ Public Class clsPParam
     Public Value As Object
 End Class
 
+''' <summary>
+''' Wraps a VB Collection created in the constructor, so Count and enumeration work on an empty
+''' list.
+''' </summary>
 <System.Runtime.InteropServices.ProgId("clsPParams_NET.clsPParams")> _
 Public Class clsPParams
     Implements System.Collections.IEnumerable
@@ -98,8 +105,12 @@ ErrorHandler:
         End Get
     End Property
 
+    ''' <summary>
+    ''' Enumerates in insertion order, and changing the collection during enumeration is not
+    ''' supported by Collection.
+    ''' </summary>
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-
+        GetEnumerator = mCol.GetEnumerator
     End Function
 
     Public Sub Remove(ByRef IndexKey As Object)

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' Reads and writes a parameter stored as a run of hexadecimal nibbles in PifData, starting at byte
 ''' pp.offset and spanning pp.ParamSize bytes, so every nibble slot is read or written.
+''' Handler created for clsEnum.nibblestring by both factory functions.
 ''' </summary>
 Class clsNibbleString
     Implements _IParamType
@@ -155,6 +156,7 @@ End Class
 ''' <summary>
 ''' Works like clsNibbleString, except that Get ends the string at the first zero nibble. Set still
 ''' writes every nibble slot, so padding zeros act as the terminator.
+''' Handler created for clsEnum.nibblestring0 by both factory functions.
 ''' </summary>
 Friend Class clsNibbleString0
     Implements _IParamType
@@ -292,6 +294,17 @@ TypeError:
     End Property
 End Class
 
+''' <summary>
+''' The interface of every parameter handler: Value reads (Get) or writes (Set) the parameter that
+''' pp defines in PifData.
+''' </summary>
+Public Interface _IParamType
+    Property Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object
+End Interface
+
+    ''' <summary>
+    ''' A class, not the interface. The factories type their handlers as _IParamType.
+    ''' </summary>
     Friend Class IParamType
         Implements _IParamType
 

@@ -3,6 +3,9 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
+''' <summary>
+''' Handler created for clsEnum.accountnumbers by GetCurrParam and LetCurrParam.
+''' </summary>
 Friend Class clsAccountNumbers
 	Implements _IParamType
 	

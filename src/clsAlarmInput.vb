@@ -9,6 +9,7 @@ Imports NET_MultiString
 ''' Parameter type for one alarm input. The getter turns the set switch into text according to the
 ''' display attribute. The setter converts the switch to a dialog choice, shows the edit dialog,
 ''' converts the result back and stores it.
+''' Handler created for clsEnum.AlarmInput by both factory functions.
 ''' </summary>
 Friend Class clsAlarmInput
     Implements _IParamType

@@ -4,6 +4,7 @@ Option Explicit On
 ''' <summary>
 ''' Shows and edits the circuit style of one input, stored in group 4 at SubItemNo + 65. The
 ''' handshaking mode in the same group at SubItemNo + 257 decides whether the style applies at all.
+''' Handler created for clsEnum.CircuitStyle by both factory functions.
 ''' </summary>
 Friend Class clsCircuitStyle
 	Implements _IParamType

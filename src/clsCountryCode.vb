@@ -7,7 +7,7 @@ Friend Class clsCountryCode
     ''' <summary>
     ''' The country code lives in parameter group 1 at ParamNo + 2.
     ''' </summary>
-    Private Property IParamType_Value(ByVal pp As clsPParam, ByRef PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
+    Private Property IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
 
             On Error GoTo LocalError
@@ -122,6 +122,7 @@ LocalError:
 
     ''' <summary>
     ''' This is the base name only; the caller appends ".mdb".
+    ''' Returns the country code definition base name, with no extension.
     ''' </summary>
     Public Function CountryCodeFileName() As String
 

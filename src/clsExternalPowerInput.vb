@@ -4,6 +4,7 @@ Option Explicit On
 ''' <summary>
 ''' Shows and edits external power monitoring for one input, stored in group 10 at SubItemNo + 2.
 ''' The setting only applies when the handshaking mode in group 4 at SubItemNo + 257 is 8.
+''' Handler created for clsEnum.ExternalPowerInput by both factory functions.
 ''' </summary>
 Friend Class clsExternalPowerInput
 	Implements _IParamType

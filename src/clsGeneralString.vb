@@ -1,3 +1,6 @@
+''' <summary>
+''' Handler created for clsEnum.generalstring by both factory functions.
+''' </summary>
 Friend Class clsGeneralString
     Implements _IParamType
     Default Public Property Value(ByVal pp As clsPParam, ByVal PifData() As Byte, Pif As clsPif) As Object Implements _IParamType.Value

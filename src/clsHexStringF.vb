@@ -1,3 +1,6 @@
+''' <summary>
+''' Handler created for clsEnum.hexstringf by both factory functions.
+''' </summary>
 Friend Class clsHexStringF
 Implements _IParamType
     Default Public Property Value(ByVal pp As clsPParam, ByVal PifData() As Byte, pif As clsPif) As Object Implements _IParamType.Value

@@ -1,3 +1,6 @@
+''' <summary>
+''' Handler created for clsEnum.ID by both factory functions.
+''' </summary>
 Friend Class ClsID
     Implements NET_PDEZ200._IParamType
 

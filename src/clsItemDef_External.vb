@@ -1,6 +1,9 @@
 Option Strict Off
 Option Explicit On
 
+''' <summary>
+''' Handler created for clsEnum.ExternalpowerOutput by both factory functions.
+''' </summary>
 Friend Class clsExternalPowerOutput
     Implements _IParamType
     ''' <summary>
@@ -361,6 +364,9 @@ Err_Renamed:
             .LogError()
         End With
     End Function
+    ''' <summary>
+    ''' Maps IP address fragment 0-3 to its error code. Any other fragment number returns 0.
+    ''' </summary>
     Private Function GetErrorNumber(ByVal iFragmentNo As Integer) As Long
         Select Case iFragmentNo
             Case 0

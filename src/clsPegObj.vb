@@ -3,6 +3,9 @@ Option Explicit On
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
+''' <summary>
+''' Exposed to COM under this ProgId. Renaming the ProgId changes the name COM clients must create.
+''' </summary>
 <System.Runtime.InteropServices.ProgId("clsPegObj_NET.clsPegObj")> _
 Public Class clsPegObj
 	
@@ -69,6 +72,50 @@ ResumeHere:
 ErrHand: 
 		With gErrObj
 			.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsPegObj", "GetParameter", , , , , gWarningLevel)
+			.AddlText = ""
+			.LogError()
+		End With
+		Resume ResumeHere
+		Resume
+	End Function
+	
+	''' <summary>
+	''' The mirror of GetParameter: finds the parameter, computes its offset and writes vNewValue
+	''' through the handler for its type. Returns the parameter, or Nothing when it is not defined.
+	''' </summary>
+	Public Function SetParameter(ByRef iItemNo As Short, ByRef iSubItemNo As Short, ByRef iParamNo As Short, ByRef PifData() As Byte, ByRef pif As clsPif, ByRef vNewValue As Object) As clsPParam
+		On Error GoTo ErrHand
+		
+		Dim CurrParam As _IParamType
+		
+		Parent = pif
+		
+		m_ItemNo = iItemNo
+		m_SubItemNo = iSubItemNo
+		m_ParamNo = iParamNo
+		
+		ThisParam = pif.PifParms(VB6.Format(iItemNo) & ":" & VB6.Format(iParamNo))
+		If Not ThisParam Is Nothing Then
+			ThisParam.SubItemNo = iSubItemNo
+			ThisParam.offset = Me.offset + ThisParam.Position
+			CurrParam = LetCurrParam(ThisParam.ParamType)
+			If Not CurrParam Is Nothing Then
+				CurrParam.Value(ThisParam, PifData, pif) = vNewValue
+			End If
+			
+			SetParameter = ThisParam
+			
+			Call SetParamSpecial(iItemNo, iSubItemNo, iParamNo, PifData, pif, vNewValue)
+		End If
+ResumeHere: 
+		On Error Resume Next
+		ThisParam = Nothing
+		CurrParam = Nothing
+		Exit Function
+		
+ErrHand: 
+		With gErrObj
+			.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsPegObj", "SetParameter", , , , , gWarningLevel)
 			.AddlText = ""
 			.LogError()
 		End With

@@ -4,6 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 ''' <summary>
 ''' Shows an input point's type as localized text, and tests an offboard group for wireless IDs.
+''' Handler for clsEnum.Pointtype. The codes below are point type numbers, not in numeric order.
 ''' </summary>
 Friend Class clsPointtype
 	Implements _IParamType
@@ -11,7 +12,7 @@ Friend Class clsPointtype
     Private Const RELAY_INPUT As Short = 8
     Private Const FIRE_VERIFIED_POINT As Short = 5
 	
-	Private ReadOnly Property _IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
+	Private Property _IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
 
             On Error GoTo ErrTrap
@@ -78,6 +79,9 @@ ErrTrap:
             Resume
 
         End Get
+        Set(ByVal value As Object)
+
+        End Set
     End Property
 
     ''' <summary>

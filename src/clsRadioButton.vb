@@ -4,6 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 ''' <summary>
 ''' Shows a report-routing option as text and lets the user change it in a dialog.
+''' Handler created for clsEnum.radiobutn by both factory functions.
 ''' </summary>
 Friend Class clsRadioButton
 	Implements _IParamType

@@ -1,5 +1,8 @@
+''' <summary>
+''' Handler created for clsEnum.Wirelessinput by both factory functions.
+''' </summary>
 Friend Class clsWSNDeviceTypeInput
-    Implements NET_RpsTLB._IParamType
+    Implements _IParamType
 
     ' ****************************************************************************
     ' Get the current value of the Parameter
@@ -15,11 +18,11 @@ Friend Class clsWSNDeviceTypeInput
     '
     ' Return value:     The current value of the Parameter
     ' ****************************************************************************
-    Private Property Value(ByVal pp As NET_RpsTLB.clsPParam, ByVal PifData() As Byte, ByVal pif As NET_RpsTLB.clsPif) As Object Implements NET_RpsTLB._IParamType.Value
+    Private Property Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
             On Error GoTo ErrHandler
 
-            Dim pegobj As New NET_RpsTLB.clsPegObj
+            Dim pegobj As New clsPegObj
             Dim iDeviceType As Short
             Dim bLoop As Boolean = False
             Dim bIsWireless As Boolean = False
@@ -79,7 +82,7 @@ ErrHandler:
         Set(ByVal Value As Object)
             On Error GoTo ErrHandler
 
-            Dim pegobj As New NET_RpsTLB.clsPegObj
+            Dim pegobj As New clsPegObj
             Dim diaWSNDevType As Object = New DSCustomDialogs.clsWSNDeviceTypeInput
             Dim wirelessID As Object = New clsWirelessPointID
             Dim iDeviceType As Integer
@@ -647,13 +650,13 @@ ErrHandler:
     ''' Returns True only for points 0 to 7 of type 0 with no ID and no zone, and only when some
     ''' point's ID or some group 8 item from 19 to 26 is nonzero.
     ''' </summary>
-    Public Function CheckAvailableInputStatus(ByVal pp As NET_RpsTLB.clsPParam, ByVal PifData() As Byte, ByVal pif As NET_RpsTLB.clsPif, ByVal iDeviceType As Integer) As Boolean
+    Public Function CheckAvailableInputStatus(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif, ByVal iDeviceType As Integer) As Boolean
         Dim lIDType As Long
         Dim iTempID, i As Short
         'check status of first 32 points only
 
         CheckAvailableInputStatus = False
-        Dim pegobj As New NET_RpsTLB.clsPegObj
+        Dim pegobj As New clsPegObj
         If pp.SubItemNo >= 0 And pp.SubItemNo < 8 Then
             If iDeviceType = 0 Then
                 lIDType = pegobj.GetParameterValue(4, 0, pp.SubItemNo + 353, PifData, pif)
@@ -701,13 +704,13 @@ ErrHandler:
     ''' Returns True when a point other than this one, or a group 8 item from 19 to 26, has a
     ''' nonzero ID. Points 8 and above always get False.
     ''' </summary>
-    Private Function CheckWirelessIDPresent(ByVal pp As NET_RpsTLB.clsPParam, ByVal PifData() As Byte, ByVal pif As NET_RpsTLB.clsPif) As Boolean
+    Private Function CheckWirelessIDPresent(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Boolean
         Dim lTempWirelessID As Long
         Dim i As Short
         Dim bIsWirelessIDpresent As Boolean
 
         CheckWirelessIDPresent = False
-        Dim pegobj As New NET_RpsTLB.clsPegObj
+        Dim pegobj As New clsPegObj
 
         If pp.SubItemNo < 8 Then
 
@@ -750,7 +753,7 @@ ErrHandler:
 
     'UMODELS START HERE
 
-    Public Function CheckDevicetypeOffBoard(ByVal pp As NET_RpsTLB.clsPParam, ByVal PifData() As Byte, ByVal pif As NET_RpsTLB.clsPif, ByRef bIsWirelessIDpresent As Boolean, Optional ByRef bIsWireless As Boolean = False) As Boolean
+    Public Function CheckDevicetypeOffBoard(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif, ByRef bIsWirelessIDpresent As Boolean, Optional ByRef bIsWireless As Boolean = False) As Boolean
         ' Scans the block of eight points that holds this point (8-15, 16-23 or 24-31), and
         ' returns True only when no point in the block has type 1 to 30, none has an ID, and at
         ' least one has a nonzero zone. bIsWirelessIDpresent is only ever set True, so the caller
@@ -759,7 +762,7 @@ ErrHandler:
         Dim iDeviceTypeOtherBoard As Short
         Dim iDeviceZoneOtherBoard As Short
         Dim bAreUmodelsPresent As Boolean
-        Dim pegobj As New NET_RpsTLB.clsPegObj
+        Dim pegobj As New clsPegObj
         Dim lWirelessIDSystem As Long
         bIsWireless = False
 

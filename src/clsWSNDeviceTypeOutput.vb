@@ -2,6 +2,9 @@ Option Strict Off
 Option Explicit On
 
 Imports DSCustomDialogs
+''' <summary>
+''' Handler created for clsEnum.Wirelessoutput by both factory functions.
+''' </summary>
 Friend Class clsWSNDeviceTypeOutput
     Implements _IParamType
     'CHANGE LOG

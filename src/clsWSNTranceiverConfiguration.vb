@@ -3,10 +3,13 @@ Option Explicit On
 
 Imports DSCustomDialogs
 
+''' <summary>
+''' Handler created for clsEnum.Wirelessconfig by both factory functions.
+''' </summary>
 Friend Class clsWSNTranceiverConfiguration
     Implements _IParamType
 
-    Private Property IParamType_Value(ByVal pp As clsPParam, ByRef PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
+    Private Property IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
 
             On Error GoTo LocalError

@@ -8,7 +8,7 @@ Option Explicit On
 Friend Class clsWirelessPointID
     Implements _IParamType
 
-    Private ReadOnly Property _IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
+    Private Property _IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
             On Error GoTo ErrHandler
 
@@ -50,6 +50,9 @@ ErrHandler:
             Resume GetValue_Exit
             Resume
         End Get
+        Set(ByVal value As Object)
+
+        End Set
     End Property
 
     ''' <summary>

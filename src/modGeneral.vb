@@ -163,6 +163,13 @@ ErrorHandler:
 	End Sub
 	
 	
+	''' <summary>
+	''' The name of this component, as App.EXEName gave it.
+	''' </summary>
+	Public Function GetEXEName() As String
+		GetEXEName = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
+	End Function
+	
 	Public Function GetMultiString(ByVal Index As Short) As String
 		
 		On Error GoTo ErrorHandler

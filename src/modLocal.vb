@@ -18,6 +18,8 @@ Module modLocal
 
     Public Const PRS_CHECK_COUNT As Short = 0 'No PRS Check for these data
 
+    Public Const SS_ZERO As Short = 0 'Sub-item 0
+
     Public Const item_Version_Info As Short = 0
     Public Const item_System As Short = 1
     Public Const item_Communicator As Short = 2
@@ -336,6 +338,9 @@ Err_Renamed:
     '===============================================================================
 End Module
 '=====================================================================================================
+''' <summary>
+''' Handler created for clsEnum.maskedvalue by both factory functions.
+''' </summary>
 Class clsMaskedValue
     Implements _IParamType
 

@@ -48,5 +48,25 @@ Module modRegistry
     Public Const LOCAL_MACHINE_PATH As String = "Software\Ixdalin\"
 	Public Const CURRENT_USER_PATH As String = "Software\Ixdalin\RPS\"
 
+	''' <summary>
+	''' Returns value Key of HKEY_LOCAL_MACHINE\Software\Ixdalin\App\Section, or Default when the key
+	''' or the value is missing.
+	''' </summary>
+	Public Function ReadFromRegistry(ByVal App As String, ByVal Section As String, ByVal Key As String, Optional ByVal [Default] As String = "") As String
+		Dim oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(LOCAL_MACHINE_PATH & App & "\" & Section)
+		If oKey Is Nothing Then Return [Default]
+		ReadFromRegistry = CStr(oKey.GetValue(Key, [Default]))
+		oKey.Close()
+	End Function
+
+	''' <summary>
+	''' Sets value Key of HKEY_LOCAL_MACHINE\Software\Ixdalin\App\Section, creating the key if needed.
+	''' </summary>
+	Public Sub WriteToRegistry(ByVal App As String, ByVal Section As String, ByVal Key As String, ByVal Value As String)
+		Dim oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LOCAL_MACHINE_PATH & App & "\" & Section)
+		oKey.SetValue(Key, Value)
+		oKey.Close()
+	End Sub
+
 
 End Module

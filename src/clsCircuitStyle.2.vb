@@ -1,6 +1,0 @@
-''' <summary>
-''' Handler created for clsEnum.CircuitStyle by both factory functions.
-''' </summary>
-Class clsCircuitStyle
-	Implements _IParamType
-End Class

@@ -1,6 +1,0 @@
-''' <summary>
-''' Handler created for clsEnum.Wirelessinput by both factory functions.
-''' </summary>
-Class clsWSNDeviceTypeInput
-	Implements _IParamType
-End Class
