@@ -3,7 +3,7 @@
 # tests under Mono in a virtual X display (the dialogs are Windows Forms).
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build NETPDEZ200.sln -nologo -v q
+dotnet build NETPDEZ200.sln -nologo -v q -clp:ErrorsOnly
 runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 cd tests/bin/Debug/net48
 MONO_IOMAP=all xvfb-run -a mono "$runner" NETPDEZ200.Tests.dll -noshadow -parallel none -xml results.xml

@@ -176,9 +176,8 @@ ErrHandler:
         ' With Option Strict Off, ba must hold a Byte array or this conversion fails. ba is
         ' assigned back afterwards so the caller sees the array that modLocal.PifInsert leaves.
         Dim ba_b() As Byte = ba
-        modLocal.PifInsert(ba_b, m_baPifData, Offset)
+        PifInsert = modLocal.PifInsert(ba_b, m_baPifData, Offset)
         ba = ba_b
-        PifInsert = 0
 
 Bye:
         On Error Resume Next
@@ -196,9 +195,8 @@ ErrHandler:
     End Function
     Public Overrides Function PifExtract(ByRef ba As Array, ByRef Offset As Integer) As Integer
         Dim ba_b() As Byte = ba
-        modLocal.PifExtract(ba_b, m_baPifData, Offset)
+        PifExtract = modLocal.PifExtract(ba_b, m_baPifData, Offset)
         ba = ba_b
-        PifExtract = 0
 
 Bye:
         On Error Resume Next
@@ -253,10 +251,10 @@ ErrHandler:
         ' against the copy still on disk.
         aDeviceCode = ComparePIF(szFileName)
         For l_i = 1 To 21
-            ' A changed section l_i is recorded on sub-item l_i - 1 of item 51, with the whole
-            ' flag array passed as the value.
+            ' A changed section l_i is recorded on sub-item l_i - 1 of item 51, with its flag as
+            ' the value.
             If aDeviceCode(l_i) = True Then
-                l_x = SetParam(51, l_i - 1, 1, aDeviceCode)
+                l_x = SetParam(51, l_i - 1, 1, aDeviceCode(l_i))
 
             End If
         Next
@@ -385,11 +383,11 @@ ErrHandler:
         Offset = 0
         If i > 0 Then
             For indx = i - 1 To 0 Step -1
-                pItem = PifEqItems.Item(indx)
+                pItem = PifEqItems.Item(CStr(indx))
                 Offset = Offset + (pItem.NofSubItems * pItem.SISize)
             Next
         End If
-        pItem = PifEqItems.Item(i)
+        pItem = PifEqItems.Item(CStr(i))
         Offset = Offset + (pItem.SISize * s)
         calcOffsetToParameter = Offset
 Bye:
@@ -411,7 +409,7 @@ ErrHandler:
     ' -----------------------------------------------------------------------------------------------------------------------------------------
     '
     Public Overrides Function PRSCheck(ByRef CaseNo As Short, ByRef Page As Collection, ByRef Parameter As Collection, ByRef Item As Collection, ByRef Entry As Collection) As Integer
-        PRSCheck = PRSCheck(CaseNo, Page, Parameter, Item, Entry)
+        PRSCheck = modLocal.PRSCheck(m_baPifData, Me, CaseNo, Page, Parameter, Item, Entry)
     End Function
     '
     Public Overrides Sub Destroy()
