@@ -26,6 +26,7 @@ Module Program
                 n += 5
             Else
                 Dim rc As Integer = pif.GetParam(i, s, p, vValue)
+                If TypeOf vValue Is String() Then vValue = String.Join(",", CType(vValue, String()))
                 Console.WriteLine(String.Format("get {0} {1} {2} = {3}: {4}", i, s, p, vValue, rc))
                 n += 4
             End If
