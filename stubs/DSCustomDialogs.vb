@@ -31,50 +31,47 @@ Namespace DSCustomDialogs
                 Return 0
             End Using
         End Function
+
+        ''' <summary>Shows the dialog for one value and writes it back on OK.</summary>
+        Public Function ShowOne(ByVal Title As String, ByVal Name As String, ByRef Value As Object) As Integer
+            Dim values() As Object = {Value}
+            ShowOne = Show(Title, {Name}, values)
+            If ShowOne = 0 Then Value = values(0)
+        End Function
     End Module
 
     ''' <summary>External power monitoring of an input or output.</summary>
     Public Class clsExternalPowerInputEZ200
         Public Function Display(ByRef Mode As Object, ByRef Setting As Object) As Integer
-            Dim values() As Object = {Setting}
-            Display = ValueDialog.Show("clsExternalPowerInputEZ200", {"Setting"}, values)
-            If Display = 0 Then Setting = values(0)
+            Return ValueDialog.ShowOne("clsExternalPowerInputEZ200", "Setting", Setting)
         End Function
     End Class
 
     ''' <summary>Report routing option of one report group.</summary>
     Public Class clsReportroutingez
         Public Function Display(ByRef RoutingOption As Object, ByRef Security As Object) As Integer
-            Dim values() As Object = {RoutingOption}
-            Display = ValueDialog.Show("clsReportroutingez", {"RoutingOption"}, values)
-            If Display = 0 Then RoutingOption = values(0)
+            Return ValueDialog.ShowOne("clsReportroutingez", "RoutingOption", RoutingOption)
         End Function
     End Class
 
     ''' <summary>Circuit style of one input.</summary>
     Public Class clsCircuitStyleEZ200
         Public Function Display(ByRef Mode As Object, ByRef Style As Object) As Integer
-            Dim values() As Object = {Style}
-            Display = ValueDialog.Show("clsCircuitStyleEZ200", {"Style"}, values)
-            If Display = 0 Then Style = values(0)
+            Return ValueDialog.ShowOne("clsCircuitStyleEZ200", "Style", Style)
         End Function
     End Class
 
     ''' <summary>Sensor sensitivity of a wireless transceiver, zero-based.</summary>
     Public Class clsWSNSensorSensitivity
         Public Function Display(ByRef FunctionType As Object, ByRef Sensitivity As Object) As Integer
-            Dim values() As Object = {Sensitivity}
-            Display = ValueDialog.Show("clsWSNSensorSensitivity", {"Sensitivity"}, values)
-            If Display = 0 Then Sensitivity = values(0)
+            Return ValueDialog.ShowOne("clsWSNSensorSensitivity", "Sensitivity", Sensitivity)
         End Function
     End Class
 
     ''' <summary>Alarm input choice, zero-based per display mode.</summary>
     Public Class clsAlarmInputEZ200
         Public Function Display(ByRef Mode As Object, ByRef Choice As Object) As Integer
-            Dim values() As Object = {Choice}
-            Display = ValueDialog.Show("clsAlarmInputEZ200", {"Choice"}, values)
-            If Display = 0 Then Choice = values(0)
+            Return ValueDialog.ShowOne("clsAlarmInputEZ200", "Choice", Choice)
         End Function
     End Class
 
@@ -94,9 +91,7 @@ Namespace DSCustomDialogs
     ''' <summary>Zone of a point.</summary>
     Public Class clsPointtypeEZ300
         Public Function Display(ByRef Zone As Object) As Integer
-            Dim values() As Object = {Zone}
-            Display = ValueDialog.Show("clsPointtypeEZ300", {"Zone"}, values)
-            If Display = 0 Then Zone = values(0)
+            Return ValueDialog.ShowOne("clsPointtypeEZ300", "Zone", Zone)
         End Function
     End Class
 
