@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Handler created for clsEnum.version. Its Value property is write-only.
 ''' A version held as one number per byte over pp.ParamSize bytes. Get joins them with dots, so
-''' 01 02 00 reads "1.2.0"; Set stores each dotted part in its byte, and missing parts as 0.
+''' 01 02 00 reads "1.2.0"; Set stores each dotted part in its byte, and missing parts as 0. A part
+''' that is no byte, or a part too many, is refused and nothing is written.
 ''' </summary>
 Class clsVersion
 	Implements _IParamType
@@ -33,14 +34,12 @@ ErrHandler:
 		Set(ByVal Value As Object)
 			On Error GoTo ErrHandler
 			Dim sParts() As String = Split(CStr(Value), ".")
+			Dim bVersion(pp.ParamSize - 1) As Byte
 			Dim i As Short
-			For i = 0 To pp.ParamSize - 1
-				If i <= UBound(sParts) Then
-					PifData(pp.offset + i) = CByte(sParts(i))
-				Else
-					PifData(pp.offset + i) = 0
-				End If
+			For i = 0 To UBound(sParts)
+				bVersion(i) = CByte(sParts(i))
 			Next i
+			bVersion.CopyTo(PifData, pp.offset)
 
 ExitProc:
 			On Error Resume Next

@@ -53,10 +53,17 @@ Public Class PlainTypeTests
     End Sub
 
     <Fact>
-    Public Sub AnInvalidTimeIsRefusedAndNothingIsWritten()
+    Public Sub AnInvalidTimeTimestampOrVersionIsRefusedAndNothingIsWritten()
         m_Pif.SetParam(45, 0, 2, "25:00")
         Assert.Equal("00:00", GetValue(m_Pif, 45, 0, 2))
         Assert.Contains("clstime.Value[Let]", ErrorLog)
+        m_Pif.SetParam(43, 0, 1, "2024-13-01")
+        Assert.Equal("2000-01-01 00:00:00", GetValue(m_Pif, 43, 0, 1))
+        Assert.Contains("clsTimestamp.Value[Let]", ErrorLog)
+        m_Pif.SetParam(50, 0, 1, "4.300")
+        m_Pif.SetParam(50, 0, 1, "4.3.2.1")
+        Assert.Equal("0.0.0", GetValue(m_Pif, 50, 0, 1))
+        Assert.Contains("clsVersion.Value[Let]", ErrorLog)
     End Sub
 
     <Fact>
