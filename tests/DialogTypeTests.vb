@@ -66,6 +66,10 @@ Public Class DialogTypeTests
         Assert.Equal(1, Value(10, 0, 5 + 1))
         Assert.Equal("Power monitored", GetValue(m_Pif, 48, 4, 2))
         Assert.Equal(" - ", GetValue(m_Pif, 48, 5, 2))
+
+        Answer("clsExternalPowerInputEZ200", "Cancel", "Setting", 0)
+        Assert.Equal(CANCELLED, Pick(48, 4, 2))
+        Assert.Equal(1, Value(10, 0, 4 + 32))
     End Sub
 
     <Fact>
