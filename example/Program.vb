@@ -20,7 +20,8 @@ Module Program
             Dim i As Short = CShort(args(n + 1)), s As Short = CShort(args(n + 2)), p As Short = CShort(args(n + 3))
             Dim vValue As Object = Nothing
             If args(n) = "set" Then
-                vValue = args(n + 4)
+                ' "-" passes Nothing, as the host does for the dialog-driven types.
+                If args(n + 4) <> "-" Then vValue = args(n + 4)
                 Console.WriteLine(String.Format("set {0} {1} {2} {3}: {4}", i, s, p, vValue, pif.SetParam(i, s, p, vValue)))
                 Console.WriteLine("SavePIF: " & pif.SavePIF(sFile))
                 n += 5
