@@ -26,7 +26,8 @@ Namespace DSCustomDialogs
                 form.CancelButton = cancel
                 If form.ShowDialog() <> DialogResult.OK Then Return CANCELLED
                 For i As Integer = 0 To Names.Length - 1
-                    Values(i) = boxes(i).Value
+                    ' Mono's NumericUpDown leaves typed text out of Value, so the text is read.
+                    Values(i) = If(IsNumeric(boxes(i).Text), CDec(boxes(i).Text), boxes(i).Value)
                 Next
                 Return 0
             End Using
