@@ -102,9 +102,10 @@ ERROR_PROC:
             ' now set the passed array data with this newly
             ' constructed mvc
             For bytesz = 0 To Len(returnstr) - 1 Step 2
-                ' Bits outside the mask keep what the buffer already held.
+                ' Bits outside the mask keep what the buffer already held, and the new text
+                ' fills only the bits inside it.
                 prevcode = PifData(offset + (bytesz / 2)) And (255 - mask)
-                newcode = Val("&H" & Mid(returnstr, bytesz + 1, 2))
+                newcode = Val("&H" & Mid(returnstr, bytesz + 1, 2)) And mask
                 mvc = prevcode Or newcode
                 PifData(offset + (bytesz / 2)) = mvc
             Next bytesz

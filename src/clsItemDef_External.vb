@@ -261,11 +261,11 @@ Err_Renamed:
                     End If
             End Select
             ' The buffer holds ParamSize*2 zero digits, which the typed text overwrites. An F then
-            ' marks the end of the text. For example, "1234" with ParamSize 4 gives "1234F000",
-            ' stored as 12 34 F0 00.
+            ' marks the end of the text when it leaves room for one. For example, "1234" with
+            ' ParamSize 4 gives "1234F000", stored as 12 34 F0 00.
             sFromEditBox = New String("0"c, length * 2)
             Mid$(sFromEditBox, 1, Len(sFromEditBox)) = value
-            If Len(value) < 32 Then Mid$(sFromEditBox, Len(value) + 1, 1) = "F"
+            If Len(value) < Len(sFromEditBox) Then Mid$(sFromEditBox, Len(value) + 1, 1) = "F"
             Dim n As Short
             ' Any dot in the input stores it as an address, even when the mode asks for a hex
             ' string.

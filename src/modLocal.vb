@@ -393,13 +393,12 @@ Class clsMaskedValue
                 ' from the LSB of the mask
                 Select Case ParamSize
                     ' A ParamSize outside 1 to 4 leaves nRetVal as Nothing. The conversion happens
-                    ' before the shift, so a two-byte field whose masked, unshifted value exceeds
-                    ' 32767 does not fit Short. That raises an error, the handler logs it, and the
-                    ' property returns Nothing.
+                    ' before the shift, so a two-byte field is taken unsigned, as a one-byte field
+                    ' is: its masked, unshifted value can reach 65535.
                     Case 1
                         nRetVal = CType(ReturnValue, Byte)
                     Case 2
-                        nRetVal = CType(ReturnValue, Short)
+                        nRetVal = CType(ReturnValue, UShort)
                     Case 3, 4
                         nRetVal = ReturnValue
                 End Select

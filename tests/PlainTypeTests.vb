@@ -112,6 +112,21 @@ Public Class PlainTypeTests
     End Sub
 
     <Fact>
+    Public Sub FieldsOfOtherSizesAndMasksThanTheShippedOnesKeepToThem()
+        Dim sDefs As String = File.ReadAllText(Path.Combine(BinDir, "EZ300paneldefs.xml"))
+        sDefs = sDefs.Replace("0:1,0,1,2,0,8,FF", "0:1,0,1,2,0,8,0F").Replace("1:42,1,42,1,8,1,FF", "1:42,1,42,1,8,2,FFFF").Replace("2:6,2,6,20,C,16,FF", "2:6,2,6,20,C,8,FF")
+        File.WriteAllText(Path.Combine(DataDir, "EZ300paneldefs.xml"), sDefs)
+        SetSetup(DataDir, BinDir)
+        Dim pif As clsPif = NewLoadedPif("other.dat")
+        Assert.Equal(0, pif.SetParam(0, 0, 1, "EZ"))
+        Assert.Equal(New Byte() {5, &HA, 0}, CType(pif.PifContents, Byte()).Take(3).ToArray())
+        Assert.Equal(0, pif.SetParam(1, 0, 42, 40000))
+        Assert.Equal(40000, CInt(GetValue(pif, 1, 0, 42)))
+        Assert.Equal(0, pif.SetParam(2, 0, 6, "1234567812345678"))
+        Assert.Equal("1234567812345678", GetValue(pif, 2, 0, 6))
+    End Sub
+
+    <Fact>
     Public Sub AnInvalidAddressIsRefusedWithItsFragmentError()
         SetAndGet(2, 0, 11, 6)
         SetAndGet(2, 0, 6, "10.0.1.2")
