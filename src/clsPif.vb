@@ -194,6 +194,7 @@ ErrHandler:
         Resume
     End Function
     Public Overrides Function PifExtract(ByRef ba As Array, ByRef Offset As Integer) As Integer
+        On Error GoTo ErrHandler
         Dim ba_b() As Byte = ba
         PifExtract = modLocal.PifExtract(ba_b, m_baPifData, Offset)
         ba = ba_b
@@ -731,8 +732,8 @@ ErrHandler:
             If m_baPifData(k) <> m_comparebyte(k) Then
                 bDlgRtn(1) = True
                 ' Once a difference is found the rest of the section is skipped. k is left at the
-                ' section's last byte so the next section starts after it.
-                k = 194
+                ' next section's first byte, where the loop also ends when nothing differs.
+                k = 195
                 Exit Do
             End If
             k = CShort(k + 1)
@@ -742,20 +743,18 @@ ErrHandler:
         For i = 2 To 20
             Dim iLimit As Short
             iLimit = CShort(i * 195 - 1)
-            k = CShort(k + 1)
             Do While k <= iLimit
                 If m_baPifData(k) <> m_comparebyte(k) Then
                     bDlgRtn(i) = True
-                    k = CShort(i * 195 - 1)
+                    k = CShort(i * 195)
                     Exit Do
                 End If
                 k = CShort(k + 1)
             Loop
         Next i
         Dim iLimit2 As Short
-        ' Section 21 covers the 196 bytes after the point where section 20 stopped.
-        iLimit2 = k + 196
-        k = CShort(k + 1)
+        ' Section 21 covers the 196 bytes from the point where section 20 stopped.
+        iLimit2 = k + 195
         Do While k <= iLimit2
             If m_baPifData(k) <> m_comparebyte(k) Then
                 bDlgRtn(21) = True

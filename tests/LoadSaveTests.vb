@@ -48,6 +48,7 @@ Public Class LoadSaveTests
         Dim pif As clsPif = NewLoadedPif()
         Assert.Equal(0, pif.SetParam(8, 0, 12, 5))
         Assert.Equal(0, pif.SetParam(8, 0, 11, 33))
+        Assert.Equal(0, pif.PifInsert(New Byte() {1}, 195))
         Dim iSaves As Integer = ZonePointNotes.Application.SaveCount
         Assert.Equal(0, pif.SavePIF(Path.Combine(DataDir, "panel.dat")))
         Assert.Equal(iSaves + 1, ZonePointNotes.Application.SaveCount)
@@ -55,8 +56,10 @@ Public Class LoadSaveTests
         Dim pifAgain As clsPif = NewLoadedPif()
         Assert.Equal(2, CInt(GetValue(pifAgain, 40, 4, 2)))
         Assert.Equal(0, CInt(GetValue(pifAgain, 40, 31, 2)))
-        ' Item 8 lies in the eighth 195-byte section (bytes 1365 to 1559).
+        ' Item 8 lies in the eighth 195-byte section (bytes 1365 to 1559), byte 195 opens the
+        ' second.
         Assert.Equal(1, CInt(GetValue(pifAgain, 51, 7, 1)))
+        Assert.Equal(1, CInt(GetValue(pifAgain, 51, 1, 1)))
         Assert.Equal(0, CInt(GetValue(pifAgain, 51, 0, 1)))
     End Sub
 
