@@ -67,7 +67,8 @@ Module modGeneral
 			gWarningLevel = 5
 		End If
 		gPifDefinitionFile = modRegistry.ReadFromRegistry(RPS_EXE, "Setup", "RPSPath", "") & "\" & modLocal.PifFileName
-		If gPifDefinitionFile = "" Then
+		' A missing RPSPath leaves only the separator and the file name.
+		If gPifDefinitionFile = "\" & modLocal.PifFileName Then
 			Call modRegistry.WriteToRegistry(RPS_EXE, "Setup", modLocal.PifRegistryName, "C:\RPS\" & PifFileName)
 			gPifDefinitionFile = "C:\RPS\" & modLocal.PifFileName
 		End If

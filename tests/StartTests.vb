@@ -21,6 +21,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub WithNoInstallPathTheDefaultDefinitionFileIsUsedAndSaved()
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Ixdalin\RPS\Setup", True)
+            key.DeleteValue("RPSPath")
+        End Using
+        Answer("NET_PDEZ200", "OK")
+        Answer("NET_PDEZ200", "OK")
+        Dim pif As New clsPif
+        Assert.Equal("C:\RPS\EZ300paneldefs", pif.DefinitionFile)
+        Using key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Ixdalin\RPS\Setup")
+            Assert.Equal("C:\RPS\EZ300paneldefs", key.GetValue("EZ300"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LoadingAMissingFileCreatesItFromTheTemplate()
         Dim sFile As String = Path.Combine(DataDir, "new.dat")
         Dim pif As New clsPif
