@@ -54,8 +54,9 @@ Friend Class clsWSNDeviceTypeInput
                 End If
             ElseIf pp.SubItemNo > 7 And pp.SubItemNo < 32 Then
                 bIsWireless = CheckDevicetypeOffBoard(pp, PifData, pif, bIsWirelessPresent)
-                ' This re-read is not clamped, so a stored type of 32 or more shows no text.
+                ' The re-read is clamped as above, so a stored type of 32 or more shows type 31.
                 iDeviceType = pegobj.GetParameterValue(4, 0, pp.SubItemNo + 257, PifData, pif)
+                If iDeviceType > 30 Then iDeviceType = 31
                 strDeviceType = GetDeviceType(iDeviceType)
                 ' Text 545 replaces the type name when the block has no type 1 to 30 and either
                 ' this point is type 0 or some point in the block has an ID.
@@ -207,15 +208,15 @@ ErrHandler:
                         End If
                     End If
                     ' These five keypad items are saved and then zeroed before any check runs.
-                    ' They are written back at lbl_exit only when bAreUmodelsPresent is set. Every
-                    ' other exit after this point leaves them zeroed, including the duplicate-ID
-                    ' exit just below.
+                    ' They are written back at lbl_exit while bAreUmodelsPresent is set, that is
+                    ' on every exit before the type is stored below.
                     If iFirstKeypadIndex Then
                         iOldParam10 = pegobj.GetParameterValue(8, 0, 10 + iFirstKeypadIndex, PifData, pif)
                         iOldParam26 = pegobj.GetParameterValue(8, 0, 26 + iFirstKeypadIndex, PifData, pif)
                         lOldParam18 = pegobj.GetParameterValue(8, 0, 18 + iFirstKeypadIndex, PifData, pif)
                         iOldParam2 = pegobj.GetParameterValue(8, 0, iFirstKeypadIndex + 2, PifData, pif)
                         iOldParam31 = pegobj.GetParameterValue(10, 0, iFirstKeypadIndex + 31, PifData, pif)
+                        bAreUmodelsPresent = True
                         Call pegobj.SetParameter(8, 0, 10 + iFirstKeypadIndex, PifData, pif, 0)
                         Call pegobj.SetParameter(8, 0, 26 + iFirstKeypadIndex, PifData, pif, 0)
                         Call pegobj.SetParameter(8, 0, 18 + iFirstKeypadIndex, PifData, pif, 0)
@@ -487,7 +488,9 @@ ErrHandler:
                     End If
 
                     ' Type 31 is never stored. It is written as 31 - 31 = 0, so only the selection
-                    ' within this call tells it apart from 0.
+                    ' within this call tells it apart from 0. The change is accepted here, so the
+                    ' zeroed keypad items stay zeroed.
+                    bAreUmodelsPresent = False
                     If iDeviceType <> 31 Then
 
                         Call pegobj.SetParameter(4, 0, pp.SubItemNo + 257, PifData, pif, iDeviceType)
