@@ -174,7 +174,9 @@ PROC_ERR:
                 ' The name is 1-based, so iExistingName + 256 is the same slot as Slot + 257
                 ' above. For example, name 5 is slot 4, with its entries at 261 and 357. The old
                 ' slot is freed before the new choice is written, so it stays free when a
-                ' different slot is picked.
+                ' different slot is picked. A refused change below puts back the data as it was
+                ' here.
+                Dim baOld() As Byte = PifData.Clone()
                 If iExistingName > 0 And iExistingName < 33 Then
 
                     'set both type and id to 0
@@ -184,7 +186,7 @@ PROC_ERR:
                     p.SetParameter(4, SS_ZERO, iExistingName + 320, PifData, pif, 0)
 
                     'new point will be imported later
-                    p.SetParameter(10, SS_ZERO, iExistingName + 2, PifData, pif, 0)
+                    p.SetParameter(10, SS_ZERO, iExistingName + 1, PifData, pif, 0)
 
                 End If
 
@@ -242,9 +244,10 @@ PROC_ERR:
                                 bDup = objClsPointID.CheckDupSystem(pp, PifData, pif, iTempIDFlag)
                             End If
 
-                            ' Leaving here does not restore the entries cleared at 156-161.
+                            ' Leaving here restores the entries cleared above.
                             If bDup Then
                                 MsgBox(GetMultiString(532), MsgBoxStyle.OkOnly, GetMultiString(530))
+                                baOld.CopyTo(PifData, 0)
                                 GoTo PROC_EXIT
                             End If
 
@@ -259,6 +262,7 @@ PROC_ERR:
                                 p.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
                             End If
                         Else
+                            baOld.CopyTo(PifData, 0)
                             GoTo PROC_EXIT
                         End If
                     End If
@@ -274,6 +278,7 @@ PROC_ERR:
 
                             If (CStr(iValue) = tmp) And (tmp <> 0) Then
                                 MsgBox(GetMultiString(532), MsgBoxStyle.OkOnly, GetMultiString(531))
+                                baOld.CopyTo(PifData, 0)
                                 GoTo PROC_EXIT
                             End If
                         End If

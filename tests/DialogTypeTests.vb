@@ -189,6 +189,38 @@ Public Class DialogTypeTests
     End Sub
 
     <Fact>
+    Public Sub ARefusedDeviceTypeChangeKeepsTheKeypadItemsOfThePoint()
+        ' Point 2 is type 8 on keypad index 5 (relay slot 0), point 3 type 0 on index 6 (slot 1).
+        SetP(4, 0, 257 + 2, 8)
+        SetP(40, 2, 2, 5)
+        SetP(8, 0, 15, 3)
+        SetP(8, 0, 31, 8)
+        SetP(10, 0, 36, 6)
+        SetP(4, 0, 353 + 2, 5000)
+        SetP(8, 0, 19, 5000)
+        Answer("clsWSNDeviceTypeInput", "OK")
+        Answer("Duplicate ID", "OK")
+        Assert.Equal(0, Pick(46, 2, 1))
+
+        SetP(8, 0, 19, 0)
+        SetP(4, 0, 353 + 2, 0)
+        Answer("clsWSNDeviceTypeInput", "OK")
+        Answer("Point type", "OK")
+        Answer("clsWirlessIDPointtypeEZ300", "Cancel")
+        Assert.Equal(0, Pick(46, 2, 1))
+        Assert.Equal({3, 8, 6}, {Value(8, 0, 15), Value(8, 0, 31), Value(10, 0, 36)})
+
+        SetP(40, 3, 2, 6)
+        SetP(8, 0, 16, 4)
+        SetP(4, 0, 33 + 3, 2)
+        Answer("clsWSNDeviceTypeInput", "OK", "DeviceType", 31)
+        Answer("Confirm", "No")
+        Assert.Equal(0, Pick(46, 3, 1))
+        Assert.Equal(4, Value(8, 0, 16))
+        Assert.Equal(2, Value(4, 0, 33 + 3))
+    End Sub
+
+    <Fact>
     Public Sub AnOutputGetsItsDeviceTypeAndWirelessPoint()
         Assert.Equal("No output device", GetValue(m_Pif, 48, 4, 1))
         Answer("clsWSNDeviceTypeOutput", "OK", "DeviceType", 8, "PointNumber", 6, "PointType", 2)
@@ -206,6 +238,30 @@ Public Class DialogTypeTests
 
         Answer("clsWSNDeviceTypeOutput", "Cancel")
         Assert.Equal(CANCELLED, Pick(48, 5, 1))
+    End Sub
+
+    <Fact>
+    Public Sub AnOutputMovedToAnotherPointFreesTheOldOneOnlyWhenTheMoveIsAccepted()
+        ' Output 4 is on wireless point 2 (name 3); item 10 holds each point's name at point + 2.
+        SetP(8, 0, 27 + 4, 8)
+        SetP(8, 0, 11 + 4, 3)
+        SetP(4, 0, 257 + 2, 8)
+        SetP(4, 0, 353 + 2, 5000)
+        SetP(4, 0, 33 + 2, 4)
+        SetP(10, 0, 2 + 2, 7)
+        SetP(10, 0, 3 + 2, 9)
+        Answer("clsWSNDeviceTypeOutput", "OK", "PointNumber", 6)
+        Answer("Information", "OK")
+        Answer("clsWirlessIDPointtypeEZ300", "Cancel")
+        Assert.Equal(0, Pick(48, 4, 1))
+        Assert.Equal({8, 5000, 4, 7}, {Value(4, 0, 257 + 2), Value(4, 0, 353 + 2), Value(4, 0, 33 + 2), Value(10, 0, 2 + 2)})
+
+        Answer("clsWSNDeviceTypeOutput", "OK", "PointNumber", 6)
+        Answer("Information", "OK")
+        Answer("clsWirlessIDPointtypeEZ300", "OK", "Zone", 9, "WirelessID", 7000)
+        Assert.Equal(0, Pick(48, 4, 1))
+        Assert.Equal({0, 0, 0, 9}, {Value(4, 0, 257 + 2), Value(4, 0, 353 + 2), Value(10, 0, 2 + 2), Value(10, 0, 3 + 2)})
+        Assert.Equal(7, Value(8, 0, 11 + 4))
     End Sub
 
     <Fact>
