@@ -174,10 +174,10 @@ PROC_ERR:
                 ' The name is 1-based, so iExistingName + 256 is the same slot as Slot + 257
                 ' above. For example, name 5 is slot 4, with its entries at 261 and 357. The old
                 ' slot is freed before the new choice is written, so it stays free when a
-                ' different slot is picked. A refused change below puts back the data as it was
-                ' here.
+                ' different slot is picked; a slot that is kept is left as it is. A refused change
+                ' below puts back the data as it was here.
                 Dim baOld() As Byte = PifData.Clone()
-                If iExistingName > 0 And iExistingName < 33 Then
+                If iExistingName > 0 And iExistingName < 33 And Not (ipointtype = 2 And iExistingName = ipointnum + 1) Then
 
                     'set both type and id to 0
                     p.SetParameter(4, SS_ZERO, iExistingName + 256, PifData, pif, 0)
@@ -269,8 +269,10 @@ PROC_ERR:
 
                     ' This is the output's ID field, just set at 225 when the dialog returned a
                     ' non-zero ID. It must not match any other slot before it is stored into the
-                    ' chosen slot at 244.
+                    ' chosen slot at 244. A kept slot whose ID lives only in the slot table keeps
+                    ' that ID.
                     tmp = p.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 19, PifData, pif)
+                    If tmp = 0 And iExistingName = ipointnum + 1 Then tmp = p.GetParameterValue(4, SS_ZERO, 353 + ipointnum, PifData, pif)
 
                     For i = 0 To 31
                         If Not 353 + ipointnum = i + 353 Then

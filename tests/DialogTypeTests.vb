@@ -241,7 +241,7 @@ Public Class DialogTypeTests
     End Sub
 
     <Fact>
-    Public Sub AnOutputMovedToAnotherPointFreesTheOldOneOnlyWhenTheMoveIsAccepted()
+    Public Sub AnOutputFreesItsPointOnAnAcceptedMoveAndKeepsAPointItStaysOn()
         ' Output 4 is on wireless point 2 (name 3); item 10 holds each point's name at point + 2.
         SetP(8, 0, 27 + 4, 8)
         SetP(8, 0, 11 + 4, 3)
@@ -262,6 +262,10 @@ Public Class DialogTypeTests
         Assert.Equal(0, Pick(48, 4, 1))
         Assert.Equal({0, 0, 0, 9}, {Value(4, 0, 257 + 2), Value(4, 0, 353 + 2), Value(10, 0, 2 + 2), Value(10, 0, 3 + 2)})
         Assert.Equal(7, Value(8, 0, 11 + 4))
+
+        Answer("clsWSNDeviceTypeOutput", "OK")
+        Assert.Equal(0, Pick(48, 4, 1))
+        Assert.Equal({8, 7000, 9}, {Value(4, 0, 257 + 6), Value(4, 0, 353 + 6), Value(4, 0, 33 + 6)})
     End Sub
 
     <Fact>
