@@ -95,10 +95,10 @@ ErrHandler:
             Mid(sResult, 1, lLen * 2) = sNewStr
 
             For lCtr = 0 To Len(sResult) - 1 Step 2
-                ' Bits outside the mask are kept from the existing byte, and then the new byte is
-                ' ORed in.
+                ' Bits outside the mask are kept from the existing byte, and then the bits of the
+                ' new byte inside the mask are ORed in.
                 b1 = CByte(PifData(lOffset + lCtr / 2) And (255 - iMask))
-                b2 = CByte(Val("&H" & Mid(sResult, lCtr + 1, 2)))
+                b2 = CByte(Val("&H" & Mid(sResult, lCtr + 1, 2)) And iMask)
                 PifData(lOffset + lCtr / 2) = b1 Or b2
             Next
 
