@@ -64,9 +64,9 @@ LocalError:
             If (value > 0) And (value < 61) Then
 
                 ' The database path is the registry setting, plus the file name, plus ".mdb".
-                DBVar = ReadFromRegistry("RPS", "Setup", "RPSPath") & "\" & CountryCodeFileName()
+                DBVar = ReadFromRegistry(RPS_EXE, "Setup", "RPSPath") & "\" & CountryCodeFileName()
 
-                MyDatabase = DAODBEngine_definst.OpenDatabase(DBVar & ".mdb")
+                MyDatabase = DAODBEngine_definst.OpenDatabase(DBVar & MDB_EXT)
 
                 DBQuery = "SELECT * FROM EZ300CountryCode"
 

@@ -162,7 +162,7 @@ ErrHandler:
     End Property
     Public Overrides Property PRSCheckCount() As Short
         Get
-            Return 0
+            Return PRS_CHECK_COUNT
         End Get
         Set(ByVal Value As Short)
         End Set
@@ -219,7 +219,7 @@ ErrHandler:
         ' A missing data file is created from the EZ200DEF.dat template in the PifDataDir registry
         ' folder before loading.
         If File.Exists(sDatFile) = False Then
-            File.Copy(ReadFromRegistry("RPS", "SetUp", "PifDataDir", "") & "\EZ200DEF.dat", sDatFile)
+            File.Copy(ReadFromRegistry(RPS_EXE, "SetUp", "PifDataDir", "") & "\EZ200DEF.dat", sDatFile)
         End If
         LoadPIF = LoadPifData(sDatFile)
 
@@ -442,11 +442,11 @@ ErrHandler:
             ' Raising here sends control to the handler, which shows, logs and clears the error.
             ' The constructor still returns an object, holding whatever was loaded before the
             ' failure.
-            Err.Raise(-2147212504)
+            Err.Raise(ERR_LOADPIF)
         End If
         l_x = LoadPifParams()
         If l_x <> 0 Then
-            Err.Raise(-2147212503)
+            Err.Raise(ERR_LOADPARAMS)
         End If
 
         If ZonePointNotes IsNot Nothing Then
@@ -493,12 +493,12 @@ ErrHandler:
         Dim l_iNumSi As Short
         Dim l_iSISize As Short
         On Error GoTo ErrHandler
-        ' The literal "XML" selects the source; only the branch for that value runs.
-        Select Case "XML"
-            Case "DATABASE"
+        ' IMPORT_TYPE selects the source; only the branch for that value runs.
+        Select Case IMPORT_TYPE
+            Case DATABASE
                 ' get the infomration from the definition database
                 Dim sql As String
-                db = DAODBEngine_definst.OpenDatabase(gPifDefinitionFile & ".mdb")
+                db = DAODBEngine_definst.OpenDatabase(gPifDefinitionFile & MDB_EXT)
                 sql = "SELECT * FROM Items ORDER BY ItemNumber ASC"
                 rs = db.OpenRecordset(sql)
                 While Not rs.EOF
@@ -511,7 +511,7 @@ ErrHandler:
                     Call PifEqItems.Add(l_sKeyName, l_iItemNumber, l_sItemName, l_iNumSi, l_iSISize, 0)
                     rs.MoveNext()
                 End While
-            Case "XML"
+            Case XML
                 ' Get the infomration from the XML file
                 Dim iFileNum As Short
                 Dim szDelimeter As String
@@ -519,15 +519,15 @@ ErrHandler:
                 ' get the items from the XML file
                 iFileNum = FreeFile()
                 szDelimeter = ","
-                FileOpen(iFileNum, gPifDefinitionFile & ".xml", OpenMode.Input)
+                FileOpen(iFileNum, gPifDefinitionFile & XML_EXT, OpenMode.Input)
                 ' Lines are skipped until one equals "<Items>" exactly, without trimming. If this
                 ' marker or "</Items>" is missing, LineInput fails at end of file and the load
                 ' returns that error.
-                Do While szToken <> "<Items>"
+                Do While szToken <> ItemsBeginTag
                     szToken = LineInput(iFileNum)
                 Loop
                 szToken = LineInput(iFileNum)
-                Do While szToken.Trim <> "</Items>"
+                Do While szToken.Trim <> ItemsEndTag
                     l_sKeyName = fieldx(szToken, 2, szDelimeter)
                     l_iItemNumber = fieldx(szToken, 3, szDelimeter)
                     l_iNumSi = fieldx(szToken, 4, szDelimeter)
@@ -573,11 +573,11 @@ ErrHandler:
         Dim l_lStartPosition As Integer
         '
         On Error GoTo ErrHandler
-        Select Case "XML"
-            Case "DATABASE"
+        Select Case IMPORT_TYPE
+            Case DATABASE
                 Dim sql As String
                 ' get the information from the definition database
-                db = DAODBEngine_definst.OpenDatabase(gPifDefinitionFile & ".mdb")
+                db = DAODBEngine_definst.OpenDatabase(gPifDefinitionFile & MDB_EXT)
                 sql = "SELECT * FROM Items ORDER BY ItemID ASC, ParmNumber ASC"
                 rs = db.OpenRecordset("PifParms")
                 While Not rs.EOF
@@ -594,7 +594,7 @@ ErrHandler:
                     Call PifParms.Add(l_sKey, l_iItemID, -1, l_iParmNumber, l_sParmName, l_iParmLength, l_iMaskValue, l_iTypeID, l_lStartPosition)
                     rs.MoveNext()
                 End While
-            Case "XML"
+            Case XML
                 ' get the information from the XML file
                 Dim iFileNum As Short
                 Dim szDelimeter As String
@@ -602,14 +602,14 @@ ErrHandler:
                 ' get the parameters from the XML file
                 iFileNum = FreeFile()
                 szDelimeter = ","
-                FileOpen(iFileNum, gPifDefinitionFile & ".xml", OpenMode.Input)
+                FileOpen(iFileNum, gPifDefinitionFile & XML_EXT, OpenMode.Input)
                 ' Same rule as for items: "<PIFParms>" must match exactly, and a missing marker
                 ' ends the load with an error.
-                Do While szToken <> "<PIFParms>"
+                Do While szToken <> PParmsBeginTag
                     szToken = LineInput(iFileNum)
                 Loop
                 szToken = LineInput(iFileNum)
-                Do While szToken.Trim <> "</PIFParms>"
+                Do While szToken.Trim <> PParmsEndTag
                     l_iItemID = fieldx(szToken, 3, szDelimeter)
                     l_iParmNumber = fieldx(szToken, 4, szDelimeter)
                     l_iTypeID = fieldx(szToken, 5, szDelimeter)
@@ -728,33 +728,33 @@ ErrHandler:
         FileGet(hFile, m_comparebyte, , False, False)
         ' Section 1 starts at byte 23, so bytes 0..22 are never compared.
         k = 23
-        Do While k <= 194
+        Do While k <= DEFAULT_BLKSIZE - 1
             If m_baPifData(k) <> m_comparebyte(k) Then
                 bDlgRtn(1) = True
                 ' Once a difference is found the rest of the section is skipped. k is left at the
                 ' next section's first byte, where the loop also ends when nothing differs.
-                k = 195
+                k = DEFAULT_BLKSIZE
                 Exit Do
             End If
             k = CShort(k + 1)
         Loop
-        ' Sections 2..20 are blocks ending at i * 195 - 1. For example, section 2 ends at byte 389
-        ' and section 20 at byte 3899.
+        ' Sections 2..20 are blocks of DEFAULT_BLKSIZE (195) bytes ending at i * 195 - 1. For
+        ' example, section 2 ends at byte 389 and section 20 at byte 3899.
         For i = 2 To 20
             Dim iLimit As Short
-            iLimit = CShort(i * 195 - 1)
+            iLimit = CShort(i * DEFAULT_BLKSIZE - 1)
             Do While k <= iLimit
                 If m_baPifData(k) <> m_comparebyte(k) Then
                     bDlgRtn(i) = True
-                    k = CShort(i * 195)
+                    k = CShort(i * DEFAULT_BLKSIZE)
                     Exit Do
                 End If
                 k = CShort(k + 1)
             Loop
         Next i
         Dim iLimit2 As Short
-        ' Section 21 covers the 196 bytes from the point where section 20 stopped.
-        iLimit2 = k + 195
+        ' Section 21 covers the LAST_BLKSIZE (196) bytes from the point where section 20 stopped.
+        iLimit2 = k + LAST_BLKSIZE - 1
         Do While k <= iLimit2
             If m_baPifData(k) <> m_comparebyte(k) Then
                 bDlgRtn(21) = True
