@@ -3,7 +3,7 @@ Option Explicit On
 
 ''' <summary>
 ''' Shows and edits the circuit style of one input, stored in group 4 at SubItemNo + 65. The
-''' handshaking mode in the same group at SubItemNo + 257 decides whether the style applies at all.
+''' device type in the same group at SubItemNo + 257 decides whether the style applies at all.
 ''' Handler created for clsEnum.CircuitStyle by both factory functions.
 ''' </summary>
 Friend Class clsCircuitStyle
@@ -26,10 +26,10 @@ Friend Class clsCircuitStyle
 			
 			' Any error is logged and the property then returns Nothing instead of text.
 			On Error GoTo GrabError
-			Dim pds As clsPegObj
+			Dim PegObj As clsPegObj
 			Dim itmno As Short
-            Dim BaudRate As Object
-            Dim Handshaking As Object
+            Dim CircuitStyle As Object
+            Dim DeviceType As Object
             Dim subitmno As Short
 			Dim prmno As Short
 			Dim DisableFlg As Boolean
@@ -38,25 +38,25 @@ Friend Class clsCircuitStyle
 			subitmno = pp.SubItemNo
 			prmno = pp.ParamNo
 			
-			pds = New clsPegObj
+			PegObj = New clsPegObj
 			
 			DisableFlg = False
-			BaudRate = pds.GetParameterValue(4, 0, CShort(subitmno + 65), PifData, pif)
-			Handshaking = pds.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
+			CircuitStyle = PegObj.GetParameterValue(4, 0, CShort(subitmno + 65), PifData, pif)
+			DeviceType = PegObj.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
 			
-            ' Only handshaking mode 0 can be hidden by the selected output. Modes 8 and 9 always
-            ' show the stored style.
-            If Handshaking = 0 Then
+            ' Only device type 0 can be hidden by the selected output. Types 8 and 9 always show
+            ' the stored style.
+            If DeviceType = 0 Then
                 'Determines if PDE was disabled based on the selected output.
                 DisableFlg = HideDSDialog(pp, PifData, pif)
             End If
 
-            Select Case Handshaking
+            Select Case DeviceType
                 Case 0, 8, 9
 
                     If DisableFlg = False Then
                         ' Stored styles 0 to 2 map to text. Any other stored value shows " - ".
-                        Select Case BaudRate
+                        Select Case CircuitStyle
                             Case 2
                                 Return GetCircuitStyleStatus(2)
                             Case 1
@@ -73,12 +73,12 @@ Friend Class clsCircuitStyle
                     Return " - "
             End Select
 			
-			pds = Nothing
+			PegObj = Nothing
 			
 GrabDone: 
 			'UPGRADE_WARNING: On Error Resume Next statement does not resume execution on the same line as the statement after an error is trapped. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="C89C82E9-11ED-4737-9FB2-D5BA6FFF4865"'
 			On Error Resume Next
-			pds = Nothing
+			PegObj = Nothing
 			Exit Property
 			
 GrabError: 
@@ -109,46 +109,46 @@ GrabError:
 
             On Error GoTo SetError
 
-            Dim pds As clsPegObj
-            Dim baudrate As Object
-            Dim Handshaking As Short
+            Dim PegObj As clsPegObj
+            Dim CircuitStyle As Object
+            Dim DeviceType As Short
             Dim CircuitStyleEZ200 As Object
             Dim cancel As Integer
             Dim DisableFlg As Boolean
 
             DisableFlg = False
-            pds = New clsPegObj
+            PegObj = New clsPegObj
             CircuitStyleEZ200 = New DSCustomDialogs.clsCircuitStyleEZ200
-            Handshaking = pds.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
-            baudrate = pds.GetParameterValue(4, 0, CShort(pp.SubItemNo + 65), PifData, pif)
+            DeviceType = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
+            CircuitStyle = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 65), PifData, pif)
 
-            If Handshaking = 0 Then
+            If DeviceType = 0 Then
                 'Determines if PDE was disabled based on the selected output.
                 DisableFlg = HideDSDialog(pp, PifData, pif)
             End If
 
-            ' For handshaking modes other than 0, 8 and 9, the style is reset to 0 and written
+            ' For device types other than 0, 8 and 9, the style is reset to 0 and written
             ' without asking. When the dialog is hidden, cancel stays 0 and the stored style is
             ' written back unchanged.
-            Select Case Handshaking
+            Select Case DeviceType
                 Case 0, 8, 9
 
                     If DisableFlg = False Then
-                        cancel = CircuitStyleEZ200.Display(Handshaking, baudrate)
+                        cancel = CircuitStyleEZ200.Display(DeviceType, CircuitStyle)
                     End If
                 Case Else
-                    baudrate = 0 'default
+                    CircuitStyle = 0 'default
             End Select
             ' A non-zero dialog result writes nothing and is passed on through lSetParamError.
             If cancel = 0 Then
-                pds.SetParameter(4, 0, CShort(pp.SubItemNo + 65), PifData, pif, baudrate)
+                PegObj.SetParameter(4, 0, CShort(pp.SubItemNo + 65), PifData, pif, CircuitStyle)
             Else
                 lSetParamError = cancel
             End If
 
 SetDone:
             On Error Resume Next
-            pds = Nothing
+            PegObj = Nothing
             Exit Property
 
 SetError:
@@ -206,16 +206,16 @@ gcError:
 		
 		Dim DevTypeHas8 As Boolean
 		Dim DevTypeHasOnboard As Boolean
-		Dim Devtype As Short
-		Dim o8161TrickleInput As Long
+		Dim iDeviceZone As Short
+		Dim lWirelessID As Long
 		Dim clsWSNDeviceType As New clsWSNDeviceTypeInput
-		Dim pdsNo As clsPegObj
+		Dim PegObj As clsPegObj
 		Dim IntOutput As Boolean
 		
-		pdsNo = New clsPegObj
+		PegObj = New clsPegObj
 		
-		Devtype = pdsNo.GetParameterValue(4, 0, CShort(pp.SubItemNo + 33), PifData, pif)
-		o8161TrickleInput = pdsNo.GetParameterValue(4, 0, CShort(pp.SubItemNo + 353), PifData, pif)
+		iDeviceZone = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 33), PifData, pif)
+		lWirelessID = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 353), PifData, pif)
 		
 		' Inputs below 8 are hidden when CheckAvailableInputStatus reports true or a non-zero
 		' value is stored at SubItemNo + 353.
@@ -223,7 +223,7 @@ gcError:
 			
 			DevTypeHas8 = clsWSNDeviceType.CheckAvailableInputStatus(pp, PifData, pif, 0)
 			
-			If Not o8161TrickleInput = 0 Then
+			If Not lWirelessID = 0 Then
 				IntOutput = True
 			End If
 			HideDSDialog = DevTypeHas8 Or IntOutput
@@ -239,7 +239,7 @@ gcError:
 hdDone: 
 		On Error Resume Next
 		clsWSNDeviceType = Nothing
-		pdsNo = Nothing
+		PegObj = Nothing
 		Exit Function
 		
 hdError: 

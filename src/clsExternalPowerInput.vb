@@ -3,7 +3,7 @@ Option Explicit On
 
 ''' <summary>
 ''' Shows and edits external power monitoring for one input, stored in group 10 at SubItemNo + 2.
-''' The setting only applies when the handshaking mode in group 4 at SubItemNo + 257 is 8.
+''' The setting only applies when the device type in group 4 at SubItemNo + 257 is 8.
 ''' Handler created for clsEnum.ExternalPowerInput by both factory functions.
 ''' </summary>
 Friend Class clsExternalPowerInput
@@ -26,10 +26,10 @@ Friend Class clsExternalPowerInput
 			
 			' Any error is logged and the property then returns Nothing instead of text.
 			On Error GoTo GrabError
-			Dim pds As clsPegObj
+			Dim PegObj As clsPegObj
 			Dim itmno As Short
-            Dim DoorSensor As Object
-            Dim Handshaking As Object
+            Dim PowerMonitor As Object
+            Dim DeviceType As Object
             Dim subitmno As Short
 			Dim prmno As Short
 			
@@ -37,16 +37,16 @@ Friend Class clsExternalPowerInput
 			subitmno = pp.SubItemNo
 			prmno = pp.ParamNo
 			
-			pds = New clsPegObj
+			PegObj = New clsPegObj
 			
-            DoorSensor = pds.GetParameterValue(10, 0, CShort(subitmno + 2), PifData, pif)
-            'UPGRADE_WARNING: Couldn't resolve default property of object Handshaking. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            Handshaking = pds.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
+            PowerMonitor = PegObj.GetParameterValue(10, 0, CShort(subitmno + 2), PifData, pif)
+            'UPGRADE_WARNING: Couldn't resolve default property of object DeviceType. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            DeviceType = PegObj.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
 
-            Select Case Handshaking
+            Select Case DeviceType
                 Case 8
                     ' Stored values 0 and 1 map to text. Anything else shows " - ".
-                    Select Case DoorSensor
+                    Select Case PowerMonitor
                         Case 1
                             Return GetPowerMonitorStatus(1)
                         Case 0
@@ -58,12 +58,12 @@ Friend Class clsExternalPowerInput
                     Return " - "
             End Select
 			
-			pds = Nothing
+			PegObj = Nothing
 			
 GrabDone: 
 			'UPGRADE_WARNING: On Error Resume Next statement does not resume execution on the same line as the statement after an error is trapped. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="C89C82E9-11ED-4737-9FB2-D5BA6FFF4865"'
 			On Error Resume Next
-			pds = Nothing
+			PegObj = Nothing
 			Exit Property
 			
 GrabError: 
@@ -94,39 +94,40 @@ GrabError:
 
             On Error GoTo SetError
 
-            Dim DoorSensor As Object
-            Dim pds As clsPegObj
-            Dim Handshaking As Short
+            Dim PowerMonitor As Object
+            Dim PegObj As clsPegObj
+            Dim DeviceType As Short
             Dim ExternalPowerEZ200 As Object
             Dim cancel As Integer
 
-            Dim pdsNo As Integer
+            Dim iOutputNo As Integer
 
-            pds = New clsPegObj
+            PegObj = New clsPegObj
 
             ExternalPowerEZ200 = New DSCustomDialogs.clsExternalPowerInputEZ200
-            Handshaking = pds.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
+            DeviceType = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
 
-            DoorSensor = pds.GetParameterValue(10, 0, CShort(pp.SubItemNo + 2), PifData, pif)
+            PowerMonitor = PegObj.GetParameterValue(10, 0, CShort(pp.SubItemNo + 2), PifData, pif)
 
-            ' For any mode but 8, the setting is reset to 0 and written without showing the
-            ' dialog.
-            Select Case Handshaking
+            ' For any device type but 8, the setting is reset to 0 and written without showing
+            ' the dialog.
+            Select Case DeviceType
                 Case 8
-                    cancel = ExternalPowerEZ200.Display(Handshaking, DoorSensor)
+                    cancel = ExternalPowerEZ200.Display(DeviceType, PowerMonitor)
                 Case Else
-                    DoorSensor = 0 'default
+                    PowerMonitor = 0 'default
             End Select
 
             ' A non-zero dialog result writes nothing and is passed on through lSetParamError.
             If cancel = 0 Then
-                pds.SetParameter(10, 0, CShort(pp.SubItemNo + 2), PifData, pif, DoorSensor)
-                ' Group 40 at item SubItemNo, parameter 2, decides whether a second location is
-                ' written. Values 5 to 8 also write the setting to group 10 at that value + 31, so
-                ' 6 writes parameter 37. Any other value writes only the first location.
-                pdsNo = pds.GetParameterValue(40, pp.SubItemNo, 2, PifData, pif)
-                If pdsNo > 4 And pdsNo < 9 Then
-                    pds.SetParameter(10, 0, CShort(pdsNo + 31), PifData, pif, DoorSensor)
+                PegObj.SetParameter(10, 0, CShort(pp.SubItemNo + 2), PifData, pif, PowerMonitor)
+                ' Group 40 at item SubItemNo, parameter 2, names the output that uses this input and
+                ' decides whether a second location is written. Outputs 5 to 8 also write the
+                ' setting to group 10 at that value + 31, so 6 writes parameter 37. Any other value
+                ' writes only the first location.
+                iOutputNo = PegObj.GetParameterValue(40, pp.SubItemNo, 2, PifData, pif)
+                If iOutputNo > 4 And iOutputNo < 9 Then
+                    PegObj.SetParameter(10, 0, CShort(iOutputNo + 31), PifData, pif, PowerMonitor)
                 End If
             Else
                 lSetParamError = cancel
@@ -134,7 +135,7 @@ GrabError:
 
 SetDone:
             On Error Resume Next
-            pds = Nothing
+            PegObj = Nothing
             Exit Property
 
 SetError:

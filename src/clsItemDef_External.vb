@@ -13,7 +13,7 @@ Friend Class clsExternalPowerOutput
     Private Property _IParamType_Value(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif) As Object Implements _IParamType.Value
         Get
             On Error GoTo Err_Renamed
-            Dim oCPi As New clsPegObj
+            Dim PegObj As New clsPegObj
             Dim uIsi As Short = pp.ItemNo
             Dim uIsi2 As Short = pp.SubItemNo
             Dim nParam As Short = pp.ParamNo
@@ -21,12 +21,12 @@ Friend Class clsExternalPowerOutput
             Dim iOffCommsType As Object
             ' Subitems 1 to 3 have no stored device type, so they are treated as 0.
             If pp.SubItemNo > 3 Then
-                iOffDevType = oCPi.GetParameterValue(10, 0, _
+                iOffDevType = PegObj.GetParameterValue(10, 0, _
                uIsi2 + 32, PifData, pif)
             Else
                 iOffDevType = 0
             End If
-            iOffCommsType = oCPi.GetParameterValue(8, 0, _
+            iOffCommsType = PegObj.GetParameterValue(8, 0, _
            uIsi2 + 27, PifData, pif)
             ' Only comms types 5 and 8 show a monitoring state. Every other type shows " - ".
             Select Case iOffCommsType
@@ -44,11 +44,11 @@ Friend Class clsExternalPowerOutput
             End Select
             ' This line is never reached, because every Select branch returns first. If an error
             ' occurs, the property returns Nothing.
-            oCPi = Nothing
+            PegObj = Nothing
 
 Exit_Function:
             On Error Resume Next
-            oCPi = Nothing
+            PegObj = Nothing
             Exit Property
 Err_Renamed:
             With gErrObj
@@ -63,15 +63,15 @@ Err_Renamed:
             Dim iResult As Integer
             On Error GoTo Err_Renamed
 
-            Dim oCPi As New clsPegObj
+            Dim PegObj As New clsPegObj
             ' This is late bound under Option Strict Off, so Display is resolved at run time.
             Dim oExtPowerCfgDialog As Object = New DSCustomDialogs.clsExternalPowerInputEZ200
-            Dim iOffCommsType As Short = oCPi.GetParameterValue(8,
+            Dim iOffCommsType As Short = PegObj.GetParameterValue(8,
                                         0, pp.SubItemNo + 27,
                                         PifData, pif)
             Dim iOffDevType As Object
             If pp.SubItemNo > 3 Then
-                iOffDevType = oCPi.GetParameterValue(10, _
+                iOffDevType = PegObj.GetParameterValue(10, _
                0, pp.SubItemNo + 32, PifData, pif)
             Else
                 iOffDevType = 0
@@ -87,17 +87,17 @@ Err_Renamed:
             ' A nonzero result from the dialog is stored in lSetParamError, and nothing is
             ' written.
             If iResult = 0 Then
-                oCPi.SetParameter(10,
+                PegObj.SetParameter(10,
                    0, pp.SubItemNo + 32, PifData, pif, iOffDevType)
 
                 ' Item 8 parameter SubItemNo+11 names a second slot that mirrors the setting. For
                 ' example, iFree = 5 also writes item 10 parameter 6. Values outside 1 to 32 skip
                 ' the mirror.
-                Dim iFree As Integer = oCPi.GetParameterValue(8,
+                Dim iFree As Integer = PegObj.GetParameterValue(8,
                                         0, pp.SubItemNo + 11,
                                         PifData, pif)
                 If iFree > 0 And iFree < 33 Then
-                    oCPi.SetParameter(10,
+                    PegObj.SetParameter(10,
                        0, iFree + 1, PifData, pif, iOffDevType)
                 End If
             Else
@@ -106,7 +106,7 @@ Err_Renamed:
 
 Exit_Function:
             On Error Resume Next
-            oCPi = Nothing
+            PegObj = Nothing
             Exit Property
 Err_Renamed:
             With gErrObj

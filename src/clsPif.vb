@@ -568,7 +568,7 @@ ErrHandler:
         Dim l_iParmNumber As Short
         Dim l_sParmName As String
         Dim l_iParmLength As Short
-        Dim l_iMaskValue As String
+        Dim l_sMaskValue As String
         Dim l_iTypeID As Short
         Dim l_lStartPosition As Integer
         '
@@ -589,9 +589,9 @@ ErrHandler:
                     l_iTypeID = rs.Fields("ParmTypeId").Value
                     l_lStartPosition = Val("&H" & rs.Fields("StartPosition").Value)
                     l_iParmLength = rs.Fields("ParmLength").Value
-                    l_iMaskValue = "" & rs.Fields("Maskvalue").Value
+                    l_sMaskValue = "" & rs.Fields("Maskvalue").Value
                     l_sKey = VB6.Format(l_iItemID, "") & ":" & VB6.Format(l_iParmNumber, "")
-                    Call PifParms.Add(l_sKey, l_iItemID, -1, l_iParmNumber, l_sParmName, l_iParmLength, l_iMaskValue, l_iTypeID, l_lStartPosition)
+                    Call PifParms.Add(l_sKey, l_iItemID, -1, l_iParmNumber, l_sParmName, l_iParmLength, l_sMaskValue, l_iTypeID, l_lStartPosition)
                     rs.MoveNext()
                 End While
             Case XML
@@ -616,11 +616,11 @@ ErrHandler:
                     ' StartPosition is hexadecimal text, so "1A" gives 26.
                     l_lStartPosition = Val("&H" & fieldx(szToken, 6, szDelimeter))
                     l_iParmLength = fieldx(szToken, 7, szDelimeter)
-                    l_iMaskValue = "" & fieldx(szToken, 8, szDelimeter)
+                    l_sMaskValue = "" & fieldx(szToken, 8, szDelimeter)
                     ' The key has the form item:parameter; for example, item 3 parameter 7 gives
                     ' "3:7".
                     l_sKey = VB6.Format(l_iItemID, "") & ":" & VB6.Format(l_iParmNumber, "")
-                    Call PifParms.Add(l_sKey, l_iItemID, -1, l_iParmNumber, l_sParmName, l_iParmLength, l_iMaskValue, l_iTypeID, l_lStartPosition)
+                    Call PifParms.Add(l_sKey, l_iItemID, -1, l_iParmNumber, l_sParmName, l_iParmLength, l_sMaskValue, l_iTypeID, l_lStartPosition)
                     szToken = LineInput(iFileNum)
                 Loop
                 FileClose(iFileNum)

@@ -45,20 +45,20 @@ ErrTrap:
             ' Declared As Object so that Display is bound at run time, which Option Strict Off
             ' allows.
             Dim objReportRouting As Object = New DSCustomDialogs.clsReportroutingez
-            Dim ctlWriteErrors As New Collection
+            Dim colSecurity As New Collection
             Dim iHandle As Integer
             Dim iOption As Short
             Dim iNewValue As Short
 
-            ' ctlWriteErrors goes to TranslateSecurity and then to Display, so both use the same
+            ' colSecurity goes to TranslateSecurity and then to Display, so both use the same
             ' collection.
-            TranslateSecurity(Value, ctlWriteErrors)
+            TranslateSecurity(Value, colSecurity)
 
             ' The dialog is seeded with the stored option, not the incoming Value.
             iOption = obj.GetParameterValue(3, 0, pp.SubItemNo, PifData, pif)
 
             'Call the reportrouting ez dialog on the new class by LATER binding with the DSR object
-            iHandle = objReportRouting.Display(iOption, ctlWriteErrors)
+            iHandle = objReportRouting.Display(iOption, colSecurity)
 
             ' Only a zero from Display leads to writes. Any other result leaves PifData as it was
             ' and is kept in lSetParamError.
@@ -137,7 +137,7 @@ ExitProc:
             On Error Resume Next
             obj = Nothing
             objReportRouting = Nothing
-            ctlWriteErrors = Nothing
+            colSecurity = Nothing
             Exit Property
 
 ErrTrap:

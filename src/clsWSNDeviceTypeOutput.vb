@@ -22,11 +22,11 @@ Friend Class clsWSNDeviceTypeOutput
 
             Dim iDeviceType As Short
             Dim sDeviceType As String
-            Dim v As New clsPegObj
+            Dim pegobj As New clsPegObj
 
             ' This is the same item the setter writes at 247, so a read after a successful Set
             ' shows the new type.
-            iDeviceType = v.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
+            iDeviceType = pegobj.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
 
             ' A code above 30 returns Nothing. A negative code raises out of range, is logged, and
             ' also returns Nothing.
@@ -36,7 +36,7 @@ Friend Class clsWSNDeviceTypeOutput
 
 PROC_EXIT:
             On Error Resume Next
-            v = Nothing
+            pegobj = Nothing
             Exit Property
 
 PROC_ERR:
@@ -68,23 +68,23 @@ PROC_ERR:
 
             On Error GoTo PROC_ERR
 
-            Dim p As New clsPegObj
-            Dim iSubitem As Object = New DSCustomDialogs.clsWSNDeviceTypeOutput
-            Dim c As New Collection
+            Dim pegobj As New clsPegObj
+            Dim diaWSNDevType As Object = New DSCustomDialogs.clsWSNDeviceTypeOutput
+            Dim colSecurity As New Collection
             Dim objClsPointID As Object
 
             objClsPointID = New clsWirelessPointID
 
             'Moved the TranslateSecurity to the beginning of the sub so that the error checking is done before anything is done that would change the value in the PIF data
             'Example; The Device Type value is changed before the Point ID is checked against duplicates.  If the Point ID is a duplicate of another, the DS tries to reset the Device Type to it's original value which is also a
-            Call TranslateSecurity(Value, c)
+            Call TranslateSecurity(Value, colSecurity)
 
             '04/19/06 - NOTE: The ordering of the checks within the Reset Condition should be consistency with that of clsWirelessPointID.CheckID method
-            iDeviceType = p.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
+            iDeviceType = pegobj.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
             ' This keeps the value from before the dialog; 257 and 288 compare against it to
             ' decide whether stored device names are cleared.
             iOrgDeviceType = iDeviceType
-            iExistingName = p.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 11, PifData, pif)
+            iExistingName = pegobj.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 11, PifData, pif)
 
             '2016.07.01 CQ #55420 DSConfig will allow user to configure incorrectly.
             'Check if input has been used (act as output) then not allow to change the device as ONBOARD
@@ -93,7 +93,7 @@ PROC_ERR:
 
                 ' Slots 0..7 use the onboard input check and slots 8..31 use the group-of-eight
                 ' offboard check.
-                iExistingPtType = p.GetParameterValue(4, SS_ZERO, Slot + 257, PifData, pif)
+                iExistingPtType = pegobj.GetParameterValue(4, SS_ZERO, Slot + 257, PifData, pif)
 
                 If iExistingPtType = 0 Then
 
@@ -122,7 +122,7 @@ PROC_ERR:
                 ElseIf iExistingPtType = 8 Then
                     ' This entry is rebuilt at 278-285, so zero here means no output's name points
                     ' at this slot.
-                    ipidFlag = p.GetParameterValue(40, Slot, 2, PifData, pif)
+                    ipidFlag = pegobj.GetParameterValue(40, Slot, 2, PifData, pif)
 
                     If ipidFlag = 0 Then
                         vValuesArray(Slot) = True
@@ -155,7 +155,7 @@ PROC_ERR:
 
             iOrgPointType = ipointtype
 
-            iTempIDFlag = p.GetParameterValue(4, SS_ZERO, ipointnum + 353, PifData, pif)
+            iTempIDFlag = pegobj.GetParameterValue(4, SS_ZERO, ipointnum + 353, PifData, pif)
 
             ' Only SubItemNo 4 and up pass this guard, so the output's fields sit at 11+SubItemNo
             ' (name), 19+SubItemNo (ID) and 27+SubItemNo (device type). For example, SubItemNo 4
@@ -167,7 +167,7 @@ PROC_ERR:
             Else
                 ' lSet 0 means the dialog was accepted. Any other value is kept in lSetParamError
                 ' and nothing is written.
-                lSet = iSubitem.Display(iDeviceType, ipointnum, ipointtype, vValuesArray, c)
+                lSet = diaWSNDevType.Display(iDeviceType, ipointnum, ipointtype, vValuesArray, colSecurity)
             End If
 
             If lSet = 0 Then
@@ -180,13 +180,13 @@ PROC_ERR:
                 If iExistingName > 0 And iExistingName < 33 And Not (ipointtype = 2 And iExistingName = ipointnum + 1) Then
 
                     'set both type and id to 0
-                    p.SetParameter(4, SS_ZERO, iExistingName + 256, PifData, pif, 0)
-                    p.SetParameter(4, SS_ZERO, iExistingName + 352, PifData, pif, 0)
-                    p.SetParameter(4, SS_ZERO, iExistingName + 32, PifData, pif, 0)
-                    p.SetParameter(4, SS_ZERO, iExistingName + 320, PifData, pif, 0)
+                    pegobj.SetParameter(4, SS_ZERO, iExistingName + 256, PifData, pif, 0)
+                    pegobj.SetParameter(4, SS_ZERO, iExistingName + 352, PifData, pif, 0)
+                    pegobj.SetParameter(4, SS_ZERO, iExistingName + 32, PifData, pif, 0)
+                    pegobj.SetParameter(4, SS_ZERO, iExistingName + 320, PifData, pif, 0)
 
                     'new point will be imported later
-                    p.SetParameter(10, SS_ZERO, iExistingName + 1, PifData, pif, 0)
+                    pegobj.SetParameter(10, SS_ZERO, iExistingName + 1, PifData, pif, 0)
 
                 End If
 
@@ -198,20 +198,20 @@ PROC_ERR:
                         MsgBox(GetMultiString(570), MsgBoxStyle.OkOnly, GetMultiString(251))
 
                         'open WSN DIO WID Point Type point type 2 screen
-                        iSubitem = New DSCustomDialogs.clsWirlessIDPointtypeEZ300
+                        diaWSNDevType = New DSCustomDialogs.clsWirlessIDPointtypeEZ300
 
                         '0-based: processor tells page index, point id, and point type
-                        iTempPoint = p.GetParameterValue(4, SS_ZERO, ipointnum + 33, PifData, pif)
-                        iTempIDFlag = p.GetParameterValue(4, SS_ZERO, ipointnum + 353, PifData, pif)
+                        iTempPoint = pegobj.GetParameterValue(4, SS_ZERO, ipointnum + 33, PifData, pif)
+                        iTempIDFlag = pegobj.GetParameterValue(4, SS_ZERO, ipointnum + 353, PifData, pif)
 
-                        lSet = iSubitem.Display(iTempPoint, iTempIDFlag)
+                        lSet = diaWSNDevType.Display(iTempPoint, iTempIDFlag)
 
                         If lSet = 0 Then
                             For i = 0 To 31
                                 ' The chosen slot is skipped, and a zero ID is never counted as a
                                 ' duplicate.
                                 If Not i = ipointnum Then
-                                    iValue = p.GetParameterValue(4, SS_ZERO, i + 353, PifData, pif)
+                                    iValue = pegobj.GetParameterValue(4, SS_ZERO, i + 353, PifData, pif)
                                     'To check for duplicates only for the valid pt id. Otherwise will result in dup issues while auto-importing new zones/tstats added in ES EBI.
                                     If iValue = iTempIDFlag And iTempIDFlag <> 0 Then
                                         bDup = True
@@ -225,7 +225,7 @@ PROC_ERR:
                                     ' This skips the output's own ID field so that re-entering the
                                     ' same ID does not count as a duplicate.
                                     If Not i = pp.SubItemNo + 19 Then
-                                        iValue = p.GetParameterValue(8, SS_ZERO, i, PifData, pif)
+                                        iValue = pegobj.GetParameterValue(8, SS_ZERO, i, PifData, pif)
 
                                         If iValue = iTempIDFlag And iTempIDFlag <> 0 Then
                                             bDup = True
@@ -255,11 +255,11 @@ PROC_ERR:
                             ' zeros written at 157.
                             If iTempIDFlag <> 0 Then
                                 'enable index bit and set the point id
-                                p.SetParameter(4, SS_ZERO, ipointnum + 353, PifData, pif, iTempIDFlag)
+                                pegobj.SetParameter(4, SS_ZERO, ipointnum + 353, PifData, pif, iTempIDFlag)
 
-                                p.SetParameter(4, SS_ZERO, ipointnum + 33, PifData, pif, iTempPoint)
+                                pegobj.SetParameter(4, SS_ZERO, ipointnum + 33, PifData, pif, iTempPoint)
 
-                                p.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
+                                pegobj.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
                             End If
                         Else
                             baOld.CopyTo(PifData, 0)
@@ -271,12 +271,12 @@ PROC_ERR:
                     ' non-zero ID. It must not match any other slot before it is stored into the
                     ' chosen slot at 244. A kept slot whose ID lives only in the slot table keeps
                     ' that ID.
-                    tmp = p.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 19, PifData, pif)
-                    If tmp = 0 And iExistingName = ipointnum + 1 Then tmp = p.GetParameterValue(4, SS_ZERO, 353 + ipointnum, PifData, pif)
+                    tmp = pegobj.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 19, PifData, pif)
+                    If tmp = 0 And iExistingName = ipointnum + 1 Then tmp = pegobj.GetParameterValue(4, SS_ZERO, 353 + ipointnum, PifData, pif)
 
                     For i = 0 To 31
                         If Not 353 + ipointnum = i + 353 Then
-                            iValue = p.GetParameterValue(4, SS_ZERO, i + 353, PifData, pif)
+                            iValue = pegobj.GetParameterValue(4, SS_ZERO, i + 353, PifData, pif)
 
                             If (CStr(iValue) = tmp) And (tmp <> 0) Then
                                 MsgBox(GetMultiString(532), MsgBoxStyle.OkOnly, GetMultiString(531))
@@ -285,45 +285,45 @@ PROC_ERR:
                             End If
                         End If
                     Next
-                    p.SetParameter(4, SS_ZERO, 353 + ipointnum, PifData, pif, tmp)
+                    pegobj.SetParameter(4, SS_ZERO, 353 + ipointnum, PifData, pif, tmp)
                 End If
 
                 ' The device type is written only after every duplicate check has passed, so an
                 ' early exit leaves it unchanged.
-                p.SetParameter(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif, iDeviceType)
+                pegobj.SetParameter(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif, iDeviceType)
 
                 If ipointtype = 2 Then
 
                     'set it to Wireless Device Address;pid=0 mean no pid
-                    p.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, ipointnum + 1)
-                    p.SetParameter(4, SS_ZERO, ipointnum + 257, PifData, pif, 8)
+                    pegobj.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, ipointnum + 1)
+                    pegobj.SetParameter(4, SS_ZERO, ipointnum + 257, PifData, pif, 8)
                     ' For a type 2 point, the ID now lives only in the slot table at 353 +
                     ' ipointnum. The output's own ID field is zeroed.
-                    p.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, 0)
+                    pegobj.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, 0)
 
                     'Device name for DIO
                     If Not iOrgDeviceType = iDeviceType Then
-                        p.SetParameter(10, SS_ZERO, ipointnum + 2, PifData, pif, 0)
+                        pegobj.SetParameter(10, SS_ZERO, ipointnum + 2, PifData, pif, 0)
 
                     Else
                         ' With the device type unchanged, the output's device name (item 10 at
                         ' SubItemNo+32) carries over to the new slot. A changed type clears it
                         ' instead.
-                        iTempType = p.GetParameterValue(10, SS_ZERO, pp.SubItemNo + 32, PifData, pif)
-                        p.SetParameter(10, SS_ZERO, ipointnum + 2, PifData, pif, iTempType)
+                        iTempType = pegobj.GetParameterValue(10, SS_ZERO, pp.SubItemNo + 32, PifData, pif)
+                        pegobj.SetParameter(10, SS_ZERO, ipointnum + 2, PifData, pif, iTempType)
 
                     End If
 
                 ElseIf ipointtype = 1 Then
                     ' SubItemNo + 31 gives 35..38 for SubItemNo 4..7, which is the range decoded
                     ' as type 1 at 129.
-                    p.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, pp.SubItemNo + 31)
+                    pegobj.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, pp.SubItemNo + 31)
                     If iOrgPointType = 2 Then
-                        p.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
+                        pegobj.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
                     End If
                 Else
-                    p.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, 0)
-                    p.SetParameter(4, SS_ZERO, iExistingName + 352, PifData, pif, 0)
+                    pegobj.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, 0)
+                    pegobj.SetParameter(4, SS_ZERO, iExistingName + 352, PifData, pif, 0)
                 End If
 
                 'if the new zone is not in the 4 onboard/board1 inputs arbitrary number in VB
@@ -332,20 +332,20 @@ PROC_ERR:
                     ' change. All 32 are zeroed, then each output whose name is a slot (1..32)
                     ' writes its output number into slot name-1. For example, item 16 holding 3
                     ' puts 6 into slot 2; names 35..38 are skipped.
-                    p.SetParameter(40, iIndex, 2, PifData, pif, 0)
+                    pegobj.SetParameter(40, iIndex, 2, PifData, pif, 0)
                 Next
 
                 For iIndex = 5 To 8
-                    tmp = p.GetParameterValue(8, SS_ZERO, 10 + iIndex, PifData, pif)
+                    tmp = pegobj.GetParameterValue(8, SS_ZERO, 10 + iIndex, PifData, pif)
                     If tmp > 0 And tmp < 33 Then
-                        p.SetParameter(40, tmp - 1, 2, PifData, pif, iIndex)
+                        pegobj.SetParameter(40, tmp - 1, 2, PifData, pif, iIndex)
                     End If
                 Next
 
                 ' This runs after the copy at 262, which only happens when the type is unchanged,
                 ' so a kept name is never cleared here.
                 If Not iOrgDeviceType = iDeviceType Then
-                    p.SetParameter(10, SS_ZERO, pp.SubItemNo + 32, PifData, pif, 0)
+                    pegobj.SetParameter(10, SS_ZERO, pp.SubItemNo + 32, PifData, pif, 0)
                 End If
             Else
                 lSetParamError = lSet
@@ -353,9 +353,9 @@ PROC_ERR:
 
 PROC_EXIT:
             On Error Resume Next
-            p = Nothing
-            iSubitem = Nothing
-            c = Nothing
+            pegobj = Nothing
+            diaWSNDevType = Nothing
+            colSecurity = Nothing
             objClsPointID = Nothing
             Exit Property
 
@@ -377,20 +377,20 @@ PROC_ERR:
 
         Dim bret As Boolean = False
 
-        Dim p As New clsPegObj
+        Dim pegobj As New clsPegObj
 
         Dim iExistingPtType As Short
-        Dim iDevcieID As Long
+        Dim iDeviceID As Long
         Dim iIndex As Short
 
         ' A non-zero ID on the slot itself means the input is in use. Otherwise a non-zero value
         ' at +33 means not in use, and failing that, any non-zero slot ID or any value in items
         ' 19..26 means in use.
-        iDevcieID = p.GetParameterValue(4, SS_ZERO, iSubItemNo + 353, PifData, pif)
+        iDeviceID = pegobj.GetParameterValue(4, SS_ZERO, iSubItemNo + 353, PifData, pif)
 
-        If iDevcieID = 0 Then
+        If iDeviceID = 0 Then
 
-            iExistingPtType = p.GetParameterValue(4, SS_ZERO, iSubItemNo + 33, PifData, pif)
+            iExistingPtType = pegobj.GetParameterValue(4, SS_ZERO, iSubItemNo + 33, PifData, pif)
 
             If iExistingPtType <> 0 Then
 
@@ -399,9 +399,9 @@ PROC_ERR:
             Else
 
                 For iIndex = 0 To 31
-                    iDevcieID = p.GetParameterValue(4, SS_ZERO, iIndex + 353, PifData, pif)
+                    iDeviceID = pegobj.GetParameterValue(4, SS_ZERO, iIndex + 353, PifData, pif)
 
-                    If iDevcieID <> 0 Then
+                    If iDeviceID <> 0 Then
                         bret = True
                         Exit For
 
@@ -411,9 +411,9 @@ PROC_ERR:
 
                 If bret = False Then
                     For iIndex = 19 To 26
-                        iDevcieID = p.GetParameterValue(8, SS_ZERO, iIndex, PifData, pif)
+                        iDeviceID = pegobj.GetParameterValue(8, SS_ZERO, iIndex, PifData, pif)
 
-                        If iDevcieID <> 0 Then
+                        If iDeviceID <> 0 Then
                             bret = True
                             Exit For
                         End If
@@ -433,7 +433,7 @@ PROC_ERR:
 
 PROC_EXIT:
         On Error Resume Next
-        p = Nothing
+        pegobj = Nothing
         Exit Function
 
 PROC_ERR:
@@ -452,7 +452,7 @@ PROC_ERR:
 
         Dim bRet As Boolean
 
-        Dim p As New clsPegObj
+        Dim pegobj As New clsPegObj
         Dim iExistingPtType As Short
         Dim iExistingPtID As Long
         Dim iStartIndex, iIndex As Short
@@ -474,7 +474,7 @@ PROC_ERR:
         ' In use if any slot in the group has a type from 1 to 30.
         For iIndex = iStartIndex To iStartIndex + 7
 
-            iExistingPtType = p.GetParameterValue(4, SS_ZERO, iIndex + 257, PifData, pif)
+            iExistingPtType = pegobj.GetParameterValue(4, SS_ZERO, iIndex + 257, PifData, pif)
 
             If iExistingPtType > 0 And iExistingPtType < 31 Then
 
@@ -488,7 +488,7 @@ PROC_ERR:
 
             For iIndex = iStartIndex To iStartIndex + 7
 
-                iExistingPtID = p.GetParameterValue(4, SS_ZERO, iIndex + 353, PifData, pif)
+                iExistingPtID = pegobj.GetParameterValue(4, SS_ZERO, iIndex + 353, PifData, pif)
 
                 If iExistingPtID <> 0 Then
                     bRet = True
@@ -504,7 +504,7 @@ PROC_ERR:
                 ' zero. The first non-zero value ends the loop with False.
                 For iIndex = iStartIndex To iStartIndex + 7
 
-                    iExistingPtType = p.GetParameterValue(4, SS_ZERO, iIndex + 33, PifData, pif)
+                    iExistingPtType = pegobj.GetParameterValue(4, SS_ZERO, iIndex + 33, PifData, pif)
 
                     If iExistingPtType <> 0 Then
                         bRet = False
@@ -521,7 +521,7 @@ PROC_ERR:
 
 PROC_EXIT:
         On Error Resume Next
-        p = Nothing
+        pegobj = Nothing
         Exit Function
 
 PROC_ERR:
