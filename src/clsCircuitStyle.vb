@@ -41,8 +41,8 @@ Friend Class clsCircuitStyle
 			PegObj = New clsPegObj
 			
 			DisableFlg = False
-			CircuitStyle = PegObj.GetParameterValue(4, 0, CShort(subitmno + 65), PifData, pif)
-			DeviceType = PegObj.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
+			CircuitStyle = PegObj.GetParameterValue(4, 0, subitmno + 65, PifData, pif)
+			DeviceType = PegObj.GetParameterValue(4, 0, subitmno + 257, PifData, pif)
 			
             ' Only device type 0 can be hidden by the selected output. Types 8 and 9 always show
             ' the stored style.
@@ -119,8 +119,8 @@ GrabError:
             DisableFlg = False
             PegObj = New clsPegObj
             CircuitStyleEZ200 = New DSCustomDialogs.clsCircuitStyleEZ200
-            DeviceType = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
-            CircuitStyle = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 65), PifData, pif)
+            DeviceType = PegObj.GetParameterValue(4, 0, pp.SubItemNo + 257, PifData, pif)
+            CircuitStyle = PegObj.GetParameterValue(4, 0, pp.SubItemNo + 65, PifData, pif)
 
             If DeviceType = 0 Then
                 'Determines if PDE was disabled based on the selected output.
@@ -141,7 +141,7 @@ GrabError:
             End Select
             ' A non-zero dialog result writes nothing and is passed on through lSetParamError.
             If cancel = 0 Then
-                PegObj.SetParameter(4, 0, CShort(pp.SubItemNo + 65), PifData, pif, CircuitStyle)
+                PegObj.SetParameter(4, 0, pp.SubItemNo + 65, PifData, pif, CircuitStyle)
             Else
                 lSetParamError = cancel
             End If
@@ -214,8 +214,8 @@ gcError:
 		
 		PegObj = New clsPegObj
 		
-		iDeviceZone = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 33), PifData, pif)
-		lWirelessID = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 353), PifData, pif)
+		iDeviceZone = PegObj.GetParameterValue(4, 0, pp.SubItemNo + 33, PifData, pif)
+		lWirelessID = PegObj.GetParameterValue(4, 0, pp.SubItemNo + 353, PifData, pif)
 		
 		' Inputs below 8 are hidden when CheckAvailableInputStatus reports true or a non-zero
 		' value is stored at SubItemNo + 353.

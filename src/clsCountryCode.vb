@@ -17,7 +17,7 @@ Friend Class clsCountryCode
 
             PegObject = New clsPegObj
 
-            vTemp = PegObject.GetParameterValue(1, 0, CShort(pp.ParamNo + 2), PifData, pif)
+            vTemp = PegObject.GetParameterValue(1, 0, pp.ParamNo + 2, PifData, pif)
 
             IParamType_Value = vTemp
 
@@ -27,7 +27,7 @@ LocalExit:
 LocalError:
             ' On failure the Get returns the error number in place of the code.
             IParamType_Value = Err.Number
-            gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsPif", "LoadPifParams", , , , , gWarningLevel)
+            gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsPif", "LoadPifParams", , , , , gWarningLevel)
 
             With gErrObj
 
@@ -58,7 +58,7 @@ LocalError:
 
             ' The code is stored before the range check, so out-of-range codes are written but
             ' apply nothing.
-            Call PegObject.SetParameter(1, 0, CShort(pp.ParamNo + 2), PifData, pif, value)
+            Call PegObject.SetParameter(1, 0, pp.ParamNo + 2, PifData, pif, value)
 
             ' Only codes 1 to 60 inclusive load the country table.
             If (value > 0) And (value < 61) Then
@@ -78,11 +78,11 @@ LocalError:
                     ' DoEvents keeps the form responsive while every row is applied.
                     Call System.Windows.Forms.Application.DoEvents()
 
-                    ItemNo = CShort(MySet.Fields("ItemNumber").Value)
+                    ItemNo = MySet.Fields("ItemNumber").Value
 
-                    SubItemNo = CShort(MySet.Fields("SubItemNumber").Value)
+                    SubItemNo = MySet.Fields("SubItemNumber").Value
 
-                    ParamNo = CShort(MySet.Fields("ParameterNumber").Value)
+                    ParamNo = MySet.Fields("ParameterNumber").Value
 
                     ' Each country has its own column named by its numeric code, so code 7 reads
                     ' column "7". The row itself names the item, sub-item and parameter to set.
@@ -106,7 +106,7 @@ LocalExit:
             MyDatabase = Nothing
             Exit Property
 LocalError:
-            gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsPif", "LoadPifParams", , , , , gWarningLevel)
+            gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsPif", "LoadPifParams", , , , , gWarningLevel)
 
             With gErrObj
                 .AddlText = ""

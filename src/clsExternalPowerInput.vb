@@ -39,9 +39,9 @@ Friend Class clsExternalPowerInput
 			
 			PegObj = New clsPegObj
 			
-            PowerMonitor = PegObj.GetParameterValue(10, 0, CShort(subitmno + 2), PifData, pif)
+            PowerMonitor = PegObj.GetParameterValue(10, 0, subitmno + 2, PifData, pif)
             'UPGRADE_WARNING: Couldn't resolve default property of object DeviceType. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            DeviceType = PegObj.GetParameterValue(4, 0, CShort(subitmno + 257), PifData, pif)
+            DeviceType = PegObj.GetParameterValue(4, 0, subitmno + 257, PifData, pif)
 
             Select Case DeviceType
                 Case 8
@@ -105,9 +105,9 @@ GrabError:
             PegObj = New clsPegObj
 
             ExternalPowerEZ200 = New DSCustomDialogs.clsExternalPowerInputEZ200
-            DeviceType = PegObj.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
+            DeviceType = PegObj.GetParameterValue(4, 0, pp.SubItemNo + 257, PifData, pif)
 
-            PowerMonitor = PegObj.GetParameterValue(10, 0, CShort(pp.SubItemNo + 2), PifData, pif)
+            PowerMonitor = PegObj.GetParameterValue(10, 0, pp.SubItemNo + 2, PifData, pif)
 
             ' For any device type but 8, the setting is reset to 0 and written without showing
             ' the dialog.
@@ -120,14 +120,14 @@ GrabError:
 
             ' A non-zero dialog result writes nothing and is passed on through lSetParamError.
             If cancel = 0 Then
-                PegObj.SetParameter(10, 0, CShort(pp.SubItemNo + 2), PifData, pif, PowerMonitor)
+                PegObj.SetParameter(10, 0, pp.SubItemNo + 2, PifData, pif, PowerMonitor)
                 ' Group 40 at item SubItemNo, parameter 2, names the output that uses this input and
                 ' decides whether a second location is written. Outputs 5 to 8 also write the
                 ' setting to group 10 at that value + 31, so 6 writes parameter 37. Any other value
                 ' writes only the first location.
                 iOutputNo = PegObj.GetParameterValue(40, pp.SubItemNo, 2, PifData, pif)
                 If iOutputNo > 4 And iOutputNo < 9 Then
-                    PegObj.SetParameter(10, 0, CShort(iOutputNo + 31), PifData, pif, PowerMonitor)
+                    PegObj.SetParameter(10, 0, iOutputNo + 31, PifData, pif, PowerMonitor)
                 End If
             Else
                 lSetParamError = cancel

@@ -45,7 +45,7 @@ ERROR_PROC:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay,, _
                     "clsGeneralString", "Value[Get]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .LogError()
             End With
             Resume EXIT_PROC
@@ -117,7 +117,7 @@ ERROR_PROC:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay,, _
                     "clsGeneralString", "Value[Let]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .LogError()
             End With
             Resume EXIT_PROC

@@ -45,7 +45,7 @@ ERROR_PROC:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay,, _
                     "clsHexStringF", "Value[Get]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .LogError()
             End With
             Resume EXIT_PROC
@@ -86,7 +86,7 @@ ERROR_PROC:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay,, _
                     "clsHexStringF", "Value[Let]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .LogError()
             End With
             Resume EXIT_PROC

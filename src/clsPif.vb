@@ -297,7 +297,7 @@ ErrHandler:
         If p = 0 Then
             pParam.Value = "???"
         Else
-            pParam = PegParm.GetParameter(i, s, Val(CStr(p)), m_baPifData, Me)
+            pParam = PegParm.GetParameter(i, s, p, m_baPifData, Me)
         End If
 
         vValue = pParam.Value
@@ -736,20 +736,20 @@ ErrHandler:
                 k = DEFAULT_BLKSIZE
                 Exit Do
             End If
-            k = CShort(k + 1)
+            k = k + 1
         Loop
         ' Sections 2..20 are blocks of DEFAULT_BLKSIZE (195) bytes ending at i * 195 - 1. For
         ' example, section 2 ends at byte 389 and section 20 at byte 3899.
         For i = 2 To 20
             Dim iLimit As Short
-            iLimit = CShort(i * DEFAULT_BLKSIZE - 1)
+            iLimit = i * DEFAULT_BLKSIZE - 1
             Do While k <= iLimit
                 If m_baPifData(k) <> m_comparebyte(k) Then
                     bDlgRtn(i) = True
-                    k = CShort(i * DEFAULT_BLKSIZE)
+                    k = i * DEFAULT_BLKSIZE
                     Exit Do
                 End If
-                k = CShort(k + 1)
+                k = k + 1
             Loop
         Next i
         Dim iLimit2 As Short
@@ -760,7 +760,7 @@ ErrHandler:
                 bDlgRtn(21) = True
                 Exit Do
             End If
-            k = CShort(k + 1)
+            k = k + 1
         Loop
         ComparePIF = VB6.CopyArray(bDlgRtn)
 

@@ -32,33 +32,33 @@ Friend Class clsPointtype
                 ' Codes 0-9 map to strings 575-584, and codes 11-14 map to strings 585-588. Code
                 ' 10 has no case.
                 Case 0
-                    Return CStr(GetMultiString(575))
+                    Return GetMultiString(575)
                 Case 1
-                    Return CStr(GetMultiString(576))
+                    Return GetMultiString(576)
                 Case 2
-                    Return CStr(GetMultiString(577))
+                    Return GetMultiString(577)
                 Case 3
-                    Return CStr(GetMultiString(578))
+                    Return GetMultiString(578)
                 Case 4
-                    Return CStr(GetMultiString(579))
+                    Return GetMultiString(579)
                 Case 5
-                    Return CStr(GetMultiString(580))
+                    Return GetMultiString(580)
                 Case 6
-                    Return CStr(GetMultiString(581))
+                    Return GetMultiString(581)
                 Case 7
-                    Return CStr(GetMultiString(582))
+                    Return GetMultiString(582)
                 Case 8
-                    Return CStr(GetMultiString(583))
+                    Return GetMultiString(583)
                 Case 9
-                    Return CStr(GetMultiString(584))
+                    Return GetMultiString(584)
                 Case 11
-                    Return CStr(GetMultiString(585))
+                    Return GetMultiString(585)
                 Case 12
-                    Return CStr(GetMultiString(586))
+                    Return GetMultiString(586)
                 Case 13
-                    Return CStr(GetMultiString(587))
+                    Return GetMultiString(587)
                 Case 14
-                    Return CStr(GetMultiString(588))
+                    Return GetMultiString(588)
             End Select
 
             ' Any code without a case ends up here, so the property returns Nothing.
@@ -113,7 +113,7 @@ ErrTrap:
         ' Reads parameters start + 353 through start + 360, so subitem 20 reads 369-376. The loop
         ' reads all eight even after a non-zero value is found.
         For iParamCounter = iOffBoardGroupStartingAddress To iOffBoardGroupStartingAddress + 7
-            lParamValue = CLng(obj.GetParameterValue(4, 0, iParamCounter + 353, PifData, pif))
+            lParamValue = obj.GetParameterValue(4, 0, iParamCounter + 353, PifData, pif)
             If lParamValue <> 0 Then
                 bWirelessIDPresentWithinOffboardGroup = True
             End If

@@ -163,10 +163,10 @@ ErrTrap:
         On Error GoTo ErrTrap
 
         Select Case iOption
-            Case 0 : sOption = CStr(GetMultiString(481))
-            Case 1 : sOption = CStr(GetMultiString(478))
-            Case 2 : sOption = CStr(GetMultiString(479))
-            Case 3 : sOption = CStr(GetMultiString(480))
+            Case 0 : sOption = GetMultiString(481)
+            Case 1 : sOption = GetMultiString(478)
+            Case 2 : sOption = GetMultiString(479)
+            Case 3 : sOption = GetMultiString(480)
         End Select
 
         GetOutputOption = sOption

@@ -23,7 +23,7 @@ Friend Class clsUnicodeString
 
             lLen = pp.ParamSize
             lOffset = pp.offset
-            iMask = CInt(Val("&H" & pp.Mask))
+            iMask = Val("&H" & pp.Mask)
 
             ' Each character comes from one byte pair, so bytes 00 41 give hex "041", which is 65,
             ' which is "A". Stored padding spaces come back as part of the string.
@@ -51,7 +51,7 @@ GetValue_Exit:
 ErrHandler:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsUnicodeString", "Value[Get]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .MsgBox_Renamed()
                 .LogError()
             End With
@@ -72,7 +72,7 @@ ErrHandler:
 
             lLen = pp.ParamSize
             lOffset = pp.offset
-            iMask = CInt(Val("&H" & pp.Mask))
+            iMask = Val("&H" & pp.Mask)
 
             For lCtr = 0 To Len(Value) - 1
                 s1 = Hex(AscW(Mid(Value, lCtr + 1, 1)))
@@ -110,7 +110,7 @@ SetValue_Exit:
 ErrHandler:
             With gErrObj
                 .Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsUnicodeString", "Value[Let]", , , , , gWarningLevel)
-                .AddlText = "ISP=" & CStr(pp.ItemNo) & "," & CStr(pp.SubItemNo) & "," & CStr(pp.ParamNo)
+                .AddlText = "ISP=" & pp.ItemNo & "," & pp.SubItemNo & "," & pp.ParamNo
                 .LogError()
             End With
             Resume SetValue_Exit

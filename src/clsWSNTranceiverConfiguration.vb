@@ -90,8 +90,8 @@ LocalError:
             Dim Index As Short
             Dim ItemNo As Short
 
-            vFunctionType = PegObject.GetParameterValue(4, 0, CShort(pp.SubItemNo + 257), PifData, pif)
-            vInertiaSensor = PegObject.GetParameterValue(4, 0, CShort(pp.SubItemNo + 289), PifData, pif)
+            vFunctionType = PegObject.GetParameterValue(4, 0, pp.SubItemNo + 257, PifData, pif)
+            vInertiaSensor = PegObject.GetParameterValue(4, 0, pp.SubItemNo + 289, PifData, pif)
 
             ' The dialog works with a zero-based code, for example 230 becomes 6. The 224 offset
             ' is added back before storing.
@@ -109,7 +109,7 @@ LocalError:
             End Select
 
             If lReturn = 0 Then
-                Call PegObject.SetParameter(4, 0, CShort(pp.SubItemNo + 289), PifData, pif, vValue)
+                Call PegObject.SetParameter(4, 0, pp.SubItemNo + 289, PifData, pif, vValue)
             Else
                 ' A non-zero dialog result leaves the stored code unchanged and is kept in
                 ' lSetParamError.
