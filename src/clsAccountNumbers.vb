@@ -35,7 +35,6 @@ Friend Class clsAccountNumbers
 				strAccount = "00" & strAccount
 			End If
 			
-			strReturn_Renamed(0) = ""
 			strReturn_Renamed(0) = strAccount
 			
 			'UPGRADE_WARNING: Couldn't resolve default property of object _IParamType_Value. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'

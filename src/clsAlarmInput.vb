@@ -20,16 +20,12 @@ Friend Class clsAlarmInput
             Dim HideDialog As Boolean
             On Error GoTo PROC_ERR
             Dim PegObj As New clsPegObj
-            Dim ItemNo As Short
             Dim SubItemNo As Short
-            Dim ParamNo As Short
             Dim SetSw As Object
             Dim AttrSw As Object
             Dim CS As Object = New clsCircuitStyle
 
-            ItemNo = pp.ItemNo
             SubItemNo = pp.SubItemNo
-            ParamNo = pp.ParamNo
 
             'Get the Set/Not Set switch from the PIF file
             SetSw = PegObj.GetParameterValue(4, 0, SubItemNo + 321, PifData, pif)

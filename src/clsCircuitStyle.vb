@@ -27,16 +27,12 @@ Friend Class clsCircuitStyle
 			' Any error is logged and the property then returns Nothing instead of text.
 			On Error GoTo GrabError
 			Dim PegObj As clsPegObj
-			Dim itmno As Short
             Dim CircuitStyle As Object
             Dim DeviceType As Object
             Dim subitmno As Short
-			Dim prmno As Short
 			Dim DisableFlg As Boolean
 			
-			itmno = pp.ItemNo
 			subitmno = pp.SubItemNo
-			prmno = pp.ParamNo
 			
 			PegObj = New clsPegObj
 			

@@ -49,7 +49,6 @@ LocalError:
             Dim ParamNo As Short
             Dim SubItemNo As Short
             Dim ItemNo As Short
-            Dim MyRps As Object
             Dim DBVar As String
             Dim PegObject As clsPegObj
             On Error GoTo LocalError

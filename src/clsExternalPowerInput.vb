@@ -27,15 +27,11 @@ Friend Class clsExternalPowerInput
 			' Any error is logged and the property then returns Nothing instead of text.
 			On Error GoTo GrabError
 			Dim PegObj As clsPegObj
-			Dim itmno As Short
             Dim PowerMonitor As Object
             Dim DeviceType As Object
             Dim subitmno As Short
-			Dim prmno As Short
 			
-			itmno = pp.ItemNo
 			subitmno = pp.SubItemNo
-			prmno = pp.ParamNo
 			
 			PegObj = New clsPegObj
 			

@@ -12,12 +12,7 @@ Friend Class clsGeneralString
             Dim mask As Integer
             Dim bytesz As Short
             Dim BITMASK As Byte
-            Dim hexValue As String
-            Dim temp As String
-            Dim textval As String
             Dim returnstr As String
-            Dim retval As String
-            Dim byte_shift As String
 
             ParamSize = pp.ParamSize
             offset = pp.offset
@@ -60,20 +55,13 @@ ERROR_PROC:
             Dim offset As Integer
             Dim mask As Integer
             Dim bytesz As Short
-            Dim BITMASK As Byte
-            Dim hexValue As String
             Dim temp As String
             Dim textval As String
             Dim returnstr As String
-            Dim retval As String
-            Dim byte_shift As Byte
 
-            Dim Prodcode As Integer
-            Dim pos As Integer
             Dim newcode As Byte
             Dim prevcode As Byte
             Dim mvc As Byte
-            Dim mshp As Byte
 
             ParamSize = pp.ParamSize
             offset = pp.offset

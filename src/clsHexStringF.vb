@@ -8,14 +8,9 @@ Implements _IParamType
             On Error GoTo ERROR_PROC
             Dim ParamSize As Short
             Dim offset As Integer
-            Dim mask As Integer
             Dim bytesz As Short
-            Dim BITMASK As Byte
-            Dim hexValue As String
             Dim temp As String
             Dim textval As String
-            Dim returnstr As String
-            Dim retval As String
             Dim fChar As Short
 
             ParamSize = pp.ParamSize
@@ -57,13 +52,8 @@ ERROR_PROC:
             On Error GoTo ERROR_PROC
             Dim ParamSize As Short
             Dim offset As Integer
-            Dim mask As Integer
             Dim bytesz As Short
-            Dim BITMASK As Byte
-            Dim hexValue As String
             Dim temp As String
-            Dim textval As String
-            Dim returnstr As String
 
             ParamSize = pp.ParamSize
             offset = pp.offset

@@ -10,12 +10,10 @@ Friend Class ClsID
             On Error GoTo ErrHandler
 
             Dim Offset As Integer
-            Dim psize As Short
             Dim sHex As String
             Dim rValue As Object
             Dim i As Short
 
-            psize = pp.ParamSize
             Offset = pp.offset
             sHex = ""
 

@@ -14,20 +14,17 @@ Friend Class clsExternalPowerOutput
         Get
             On Error GoTo Err_Renamed
             Dim PegObj As New clsPegObj
-            Dim uIsi As Short = pp.ItemNo
-            Dim uIsi2 As Short = pp.SubItemNo
-            Dim nParam As Short = pp.ParamNo
             Dim iOffDevType As Object
             Dim iOffCommsType As Object
             ' Subitems 1 to 3 have no stored device type, so they are treated as 0.
             If pp.SubItemNo > 3 Then
                 iOffDevType = PegObj.GetParameterValue(10, 0, _
-               uIsi2 + 32, PifData, pif)
+               pp.SubItemNo + 32, PifData, pif)
             Else
                 iOffDevType = 0
             End If
             iOffCommsType = PegObj.GetParameterValue(8, 0, _
-           uIsi2 + 27, PifData, pif)
+           pp.SubItemNo + 27, PifData, pif)
             ' Only comms types 5 and 8 show a monitoring state. Every other type shows " - ".
             Select Case iOffCommsType
                 Case 5, 8

@@ -242,7 +242,6 @@ ErrHandler:
         Dim l_j As Short ' loop counter
         Dim l_x As Integer ' return value from function calls
         Dim pParam As New clsPParam
-        Dim l_sTmp As String
         On Error GoTo ErrHandler
         '
         ' save byte #18 - system configuration
@@ -562,7 +561,6 @@ ErrHandler:
     Private Function LoadPifParams() As Integer
         Dim db As Database
         Dim rs As Recordset
-        Dim l_sKeyName As String
         Dim l_sKey As String
         Dim l_iItemID As Short
         Dim l_iParmNumber As Short
@@ -683,8 +681,6 @@ ErrHandler:
     '
     Private Function SavePifData(ByRef szFn As String) As Integer
         Dim hFile As Short
-        Dim bDlgRtn(21) As Boolean
-        Dim pTmp As New clsPParam
         On Error GoTo ErrHandler
         hFile = FreeFile()
         FileOpen(hFile, szFn, OpenMode.Binary, OpenAccess.ReadWrite)
@@ -718,7 +714,6 @@ ErrHandler:
         Dim i As Short
         Dim k As Short
         Dim bDlgRtn(21) As Boolean
-        Dim pTmp As New clsPParam
         On Error GoTo ErrHandler
         hFile = FreeFile()
         FileOpen(hFile, sDatFile, OpenMode.Binary, OpenAccess.ReadWrite)
@@ -817,10 +812,7 @@ ErrHandler:
     Private Function ConvertDATFile(ByVal szFn As String, ByRef iFileNum As Short)
         Dim bTemp() As Byte ' byte array to hold the old dat file
         Dim iPosn As Integer ' current position in the .dat file
-        Dim i As Integer ' current position in bTemp
         Dim iCounter As Integer
-        Dim iOtherCounter As Integer
-        Dim iGroup As Integer
         Dim iCorrectLength As Integer
         Dim iBitMove As Integer
         iBitMove = 0

@@ -18,13 +18,9 @@ Friend Class clsPointtype
             On Error GoTo ErrTrap
 
             Dim obj As New clsPegObj
-            Dim iItemNo As Short
             Dim iSubItemNo As Short
-            Dim iParamNo As Short
 
-            iItemNo = pp.ItemNo
             iSubItemNo = pp.SubItemNo
-            iParamNo = pp.ParamNo
 
             ' The type is parameter iSubItemNo + 33 of item 4. For example, subitem 2 reads
             ' parameter 35.
@@ -94,7 +90,6 @@ ErrTrap:
         bWirelessIDPresentWithinOffboardGroup = False
 
         Dim obj As New clsPegObj
-        Dim iParamNo2 As Short
         Dim lParamValue As Long
 
         'Set the starting address based on which Array he clicks into

@@ -20,13 +20,8 @@ Friend Class clsWSNTranceiverConfiguration
             Dim vFunctionType As Object
             Dim vInertiaSensor As Object
             Dim SubIndex As Short
-            Dim Index As Short
-            Dim ItemNo As Short
-            Dim lReturn As Integer
 
-            ItemNo = pp.ItemNo
             SubIndex = pp.SubItemNo
-            Index = pp.ParamNo
 
             ' Both values are read from parameter group 4. The function type is at SubIndex + 257
             ' and the sensor code at SubIndex + 289, so each sub-item has its own pair.
@@ -78,7 +73,6 @@ LocalError:
 
             On Error GoTo LocalError
 
-            Dim nFunctionCode As Short
             Dim lReturn As Integer
             Dim PegObject As clsPegObj
             Dim CustomDialog As Object
@@ -86,9 +80,6 @@ LocalError:
             CustomDialog = New clsWSNSensorSensitivity
             Dim vFunctionType As Short
             Dim vInertiaSensor As Object
-            Dim SubIndex As Short
-            Dim Index As Short
-            Dim ItemNo As Short
 
             vFunctionType = PegObject.GetParameterValue(4, 0, pp.SubItemNo + 257, PifData, pif)
             vInertiaSensor = PegObject.GetParameterValue(4, 0, pp.SubItemNo + 289, PifData, pif)

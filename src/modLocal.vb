@@ -368,7 +368,6 @@ Class clsMaskedValue
             Dim nRetVal As Object
 
             ' There is a return mask on a masked-parameter
-            Dim PackedValue As Integer
             Dim ReturnValue As Integer
 
             ' Recover the location of the data; store on the stack
@@ -446,8 +445,6 @@ Err_Renamed:
             Dim s As String
 
             'Get the output value as a hex string
-            Dim PackedValue As Integer
-            Dim ReturnValue As Integer
             Dim j As Short
 
             'Recover the location of the data; store on the stack
