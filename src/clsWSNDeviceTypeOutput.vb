@@ -24,8 +24,8 @@ Friend Class clsWSNDeviceTypeOutput
             Dim sDeviceType As String
             Dim pegobj As New clsPegObj
 
-            ' This is the same item the setter writes at 247, so a read after a successful Set
-            ' shows the new type.
+            ' This is the same item the setter writes once every check has passed, so a read
+            ' after a successful Set shows the new type.
             iDeviceType = pegobj.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
 
             ' A code above 30 returns Nothing. A negative code raises out of range, is logged, and
@@ -81,8 +81,8 @@ PROC_ERR:
 
             '04/19/06 - NOTE: The ordering of the checks within the Reset Condition should be consistency with that of clsWirelessPointID.CheckID method
             iDeviceType = pegobj.GetParameterValue(8, SS_ZERO, 27 + pp.SubItemNo, PifData, pif)
-            ' This keeps the value from before the dialog; 257 and 288 compare against it to
-            ' decide whether stored device names are cleared.
+            ' This keeps the value from before the dialog; the device name writes below compare
+            ' against it to decide whether stored device names are cleared.
             iOrgDeviceType = iDeviceType
             iExistingName = pegobj.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 11, PifData, pif)
 
@@ -110,8 +110,7 @@ PROC_ERR:
                 End If
 
                 ' bInputUsed is refreshed only for slots whose type is 0, and only those slots
-                ' read it at 106. The point's own slot is True unless it is free and its input is
-                ' unused.
+                ' read it. The point's own slot is True unless it is free and its input is unused.
                 If iExistingPtType = 0 Or Slot = iExistingName - 1 Then
                     If iExistingPtType = 0 And Not bInputUsed Then
                         vValuesArray(Slot) = False
@@ -120,8 +119,8 @@ PROC_ERR:
                     End If
 
                 ElseIf iExistingPtType = 8 Then
-                    ' This entry is rebuilt at 278-285, so zero here means no output's name points
-                    ' at this slot.
+                    ' This entry is rebuilt after every accepted change, so zero here means no
+                    ' output's name points at this slot.
                     ipidFlag = pegobj.GetParameterValue(40, Slot, 2, PifData, pif)
 
                     If ipidFlag = 0 Then
@@ -159,8 +158,8 @@ PROC_ERR:
 
             ' Only SubItemNo 4 and up pass this guard, so the output's fields sit at 11+SubItemNo
             ' (name), 19+SubItemNo (ID) and 27+SubItemNo (device type). For example, SubItemNo 4
-            ' uses items 15, 23 and 31, which is why the loops at 193 and 281 cover 23..26 and
-            ' 5..8.
+            ' uses items 15, 23 and 31, which is why the loops over the output IDs and names
+            ' below cover 23..26 and 5..8.
             If pp.SubItemNo + 1 > 0 And pp.SubItemNo + 1 < 5 Then 'A, B, C, D
                 MsgBox(GetMultiString(527), MsgBoxStyle.OkOnly, GetMultiString(529))
                 GoTo PROC_EXIT
@@ -192,7 +191,7 @@ PROC_ERR:
 
                 If ipointtype = 2 Then
                     ' The ID dialog only opens when a different slot was chosen. Keeping the same
-                    ' slot goes straight to the check at 232.
+                    ' slot goes straight to the duplicate check of the output's ID below.
                     If Not iExistingName = ipointnum + 1 Then
 
                         MsgBox(GetMultiString(570), MsgBoxStyle.OkOnly, GetMultiString(251))
@@ -252,7 +251,7 @@ PROC_ERR:
                             End If
 
                             ' A zero ID from the dialog writes nothing, so the slot keeps the
-                            ' zeros written at 157.
+                            ' zeros written when the old slot was freed.
                             If iTempIDFlag <> 0 Then
                                 'enable index bit and set the point id
                                 pegobj.SetParameter(4, SS_ZERO, ipointnum + 353, PifData, pif, iTempIDFlag)
@@ -267,9 +266,9 @@ PROC_ERR:
                         End If
                     End If
 
-                    ' This is the output's ID field, just set at 225 when the dialog returned a
+                    ' This is the output's ID field, just set above when the dialog returned a
                     ' non-zero ID. It must not match any other slot before it is stored into the
-                    ' chosen slot at 244. A kept slot whose ID lives only in the slot table keeps
+                    ' chosen slot below. A kept slot whose ID lives only in the slot table keeps
                     ' that ID.
                     tmp = pegobj.GetParameterValue(8, SS_ZERO, pp.SubItemNo + 19, PifData, pif)
                     If tmp = 0 And iExistingName = ipointnum + 1 Then tmp = pegobj.GetParameterValue(4, SS_ZERO, 353 + ipointnum, PifData, pif)
@@ -316,7 +315,7 @@ PROC_ERR:
 
                 ElseIf ipointtype = 1 Then
                     ' SubItemNo + 31 gives 35..38 for SubItemNo 4..7, which is the range decoded
-                    ' as type 1 at 129.
+                    ' as type 1 above.
                     pegobj.SetParameter(8, SS_ZERO, 11 + pp.SubItemNo, PifData, pif, pp.SubItemNo + 31)
                     If iOrgPointType = 2 Then
                         pegobj.SetParameter(8, SS_ZERO, 19 + pp.SubItemNo, PifData, pif, iTempIDFlag)
@@ -342,8 +341,8 @@ PROC_ERR:
                     End If
                 Next
 
-                ' This runs after the copy at 262, which only happens when the type is unchanged,
-                ' so a kept name is never cleared here.
+                ' This runs after the device name copy above, which only happens when the type is
+                ' unchanged, so a kept name is never cleared here.
                 If Not iOrgDeviceType = iDeviceType Then
                     pegobj.SetParameter(10, SS_ZERO, pp.SubItemNo + 32, PifData, pif, 0)
                 End If
