@@ -318,7 +318,7 @@ Err_Renamed:
         End If
 
         If Left(vNewValue, 1) = "." Or Right(vNewValue, 1) = "." Then
-            Err.Raise(-2147212400) 'invalid ip
+            Err.Raise(ERR_INVALID_IP_FORMAT)
         End If
         start = 0
         i = 0
@@ -346,7 +346,7 @@ Err_Renamed:
         Loop Until end1 <= 0
 
         If i <> 4 Then
-            Err.Raise(-2147212400) 'invalid ip
+            Err.Raise(ERR_INVALID_IP_FORMAT)
         End If
         ValidateIP = bTemp
 Exit_Function:
@@ -367,13 +367,13 @@ Err_Renamed:
     Private Function GetErrorNumber(ByVal iFragmentNo As Integer) As Long
         Select Case iFragmentNo
             Case 0
-                GetErrorNumber = -2147212404
+                GetErrorNumber = ERR_INVALID_IP_ADDR1
             Case 1
-                GetErrorNumber = -2147212403
+                GetErrorNumber = ERR_INVALID_IP_ADDR2
             Case 2
-                GetErrorNumber = -2147212402
+                GetErrorNumber = ERR_INVALID_IP_ADDR3
             Case 3
-                GetErrorNumber = -2147212401
+                GetErrorNumber = ERR_INVALID_IP_ADDR4
         End Select
     End Function
 End Class
