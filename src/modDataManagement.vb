@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-Imports NET_ErrorObject
+Imports ErrorObject
 
 ''' <summary>
 ''' Parameters are Object and Option Strict is Off, so And, Or and ^ bind at run time, and ^ always
