@@ -204,7 +204,7 @@ gcError:
 		Dim DevTypeHasOnboard As Boolean
 		Dim iDeviceZone As Short
 		Dim lWirelessID As Long
-		Dim clsWSNDeviceType As New clsWSNDeviceTypeInput
+		Dim DeviceTypeInput As New clsWSNDeviceTypeInput
 		Dim PegObj As clsPegObj
 		Dim IntOutput As Boolean
 		
@@ -217,7 +217,7 @@ gcError:
 		' value is stored at SubItemNo + 353.
 		If pp.SubItemNo < 8 Then
 			
-			DevTypeHas8 = clsWSNDeviceType.CheckAvailableInputStatus(pp, PifData, pif, 0)
+			DevTypeHas8 = DeviceTypeInput.CheckAvailableInputStatus(pp, PifData, pif, 0)
 			
 			If Not lWirelessID = 0 Then
 				IntOutput = True
@@ -227,14 +227,14 @@ gcError:
 		Else
             ' IntOutput is still False on this path, so it only counts if CheckDevicetypeOffBoard
             ' sets it. Otherwise the input is hidden whenever its device type is not off-board.
-            DevTypeHasOnboard = Not clsWSNDeviceType.CheckDevicetypeOffBoard(pp, PifData, pif, IntOutput, False) 'Refer the function to check if Device Type is in offboard code.
+            DevTypeHasOnboard = Not DeviceTypeInput.CheckDevicetypeOffBoard(pp, PifData, pif, IntOutput, False) 'Refer the function to check if Device Type is in offboard code.
 			HideDSDialog = DevTypeHasOnboard Or IntOutput
 			
 		End If
 		
 hdDone: 
 		On Error Resume Next
-		clsWSNDeviceType = Nothing
+		DeviceTypeInput = Nothing
 		PegObj = Nothing
 		Exit Function
 		

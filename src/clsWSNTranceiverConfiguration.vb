@@ -60,7 +60,7 @@ LocalExit:
             Exit Property
 LocalError:
             ' Nothing is assigned before the jump here, so the Get returns Nothing after logging.
-            gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsSC_Item26", "Value[Get]", , , , , gWarningLevel)
+            gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsSC_Item26", "Value[Get]", , , , , gWarningLevel)
             With gErrObj
                 .AddlText = ""
                 .LogError()
@@ -113,7 +113,7 @@ LocalExit:
 
             Exit Property
 LocalError:
-            gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsSC_Item26", "Value[Let]", , , , , gWarningLevel)
+            gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsSC_Item26", "Value[Let]", , , , , gWarningLevel)
 
             With gErrObj
                 .AddlText = ""
@@ -138,12 +138,12 @@ LocalError:
         MotionSensorSetting(0) = GetMultiString(482)    'SEL_ENABLE_DISABLE_MOTION_SENSOR_0
         MotionSensorSetting(1) = GetMultiString(483)    'SEL_ENABLE_DISABLE_MOTION_SENSOR_1
 
-        GetMotionSensorSetting = CStr(MotionSensorSetting(Index))
+        GetMotionSensorSetting = MotionSensorSetting(Index)
 GetString_Exit:
         On Error Resume Next
         Exit Function
 GetString_Error:
-        gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsAltCommConfiguration", "GetFunctionType", , , , , gWarningLevel)
+        gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsAltCommConfiguration", "GetFunctionType", , , , , gWarningLevel)
 
         With gErrObj
             .AddlText = ""
@@ -155,37 +155,37 @@ GetString_Error:
     End Function
     Private Function GetInertiaSensorSetting(ByRef Index As Object) As String
         ' Entries 4 to 7 use the literal "-" instead of a translated string.
-        Dim MotionSensorSetting(16) As String
+        Dim InertiaSensorSetting(16) As String
         On Error GoTo GetString_Error
 
         ' Callers pass 0 to 15. Index 16 is never filled.
-        If Index > UBound(MotionSensorSetting) Then
+        If Index > UBound(InertiaSensorSetting) Then
             Exit Function
         End If
 
-        MotionSensorSetting(0) = GetMultiString(484)    'SEL_ENABLE_DISABLE_ACCELERATION_ONLY_SENSOR__0
-        MotionSensorSetting(1) = GetMultiString(485)    'SEL_ENABLE_DISABLE_ACCELERATION_ONLY_SENSOR__1
-        MotionSensorSetting(2) = GetMultiString(486)    'SEL_ENABLE_DISABLE_ACCELERATION_3D_SENSOR_0
-        MotionSensorSetting(3) = GetMultiString(487)    'SEL_ENABLE_DISABLE_ACCELERATION_3D_SENSOR_1
-        MotionSensorSetting(4) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__0
-        MotionSensorSetting(5) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__1
-        MotionSensorSetting(6) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__2
-        MotionSensorSetting(7) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__3
-        MotionSensorSetting(8) = GetMultiString(488)    'SEL_ENABLE_DISABLE_TILT_SENSOR_0
-        MotionSensorSetting(9) = GetMultiString(489)    'SEL_ENABLE_DISABLE_TILT_SENSOR_1
-        MotionSensorSetting(10) = GetMultiString(490)   'SEL_ENABLE_DISABLE_TILT_SENSOR_2
-        MotionSensorSetting(11) = GetMultiString(491)   'SEL_ENABLE_DISABLE_TILT_SENSOR_3
-        MotionSensorSetting(12) = GetMultiString(492)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_0
-        MotionSensorSetting(13) = GetMultiString(493)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_1
-        MotionSensorSetting(14) = GetMultiString(494)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_2
-        MotionSensorSetting(15) = GetMultiString(495)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_3
+        InertiaSensorSetting(0) = GetMultiString(484)    'SEL_ENABLE_DISABLE_ACCELERATION_ONLY_SENSOR__0
+        InertiaSensorSetting(1) = GetMultiString(485)    'SEL_ENABLE_DISABLE_ACCELERATION_ONLY_SENSOR__1
+        InertiaSensorSetting(2) = GetMultiString(486)    'SEL_ENABLE_DISABLE_ACCELERATION_3D_SENSOR_0
+        InertiaSensorSetting(3) = GetMultiString(487)    'SEL_ENABLE_DISABLE_ACCELERATION_3D_SENSOR_1
+        InertiaSensorSetting(4) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__0
+        InertiaSensorSetting(5) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__1
+        InertiaSensorSetting(6) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__2
+        InertiaSensorSetting(7) = "-"                    'SEL_ENABLE_DISABLE_SHOCK_SENSOR__3
+        InertiaSensorSetting(8) = GetMultiString(488)    'SEL_ENABLE_DISABLE_TILT_SENSOR_0
+        InertiaSensorSetting(9) = GetMultiString(489)    'SEL_ENABLE_DISABLE_TILT_SENSOR_1
+        InertiaSensorSetting(10) = GetMultiString(490)   'SEL_ENABLE_DISABLE_TILT_SENSOR_2
+        InertiaSensorSetting(11) = GetMultiString(491)   'SEL_ENABLE_DISABLE_TILT_SENSOR_3
+        InertiaSensorSetting(12) = GetMultiString(492)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_0
+        InertiaSensorSetting(13) = GetMultiString(493)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_1
+        InertiaSensorSetting(14) = GetMultiString(494)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_2
+        InertiaSensorSetting(15) = GetMultiString(495)   'SEL_ENABLE_DISABLE_GYRO_SENSOR_3
 
-        GetInertiaSensorSetting = CStr(MotionSensorSetting(Index))
+        GetInertiaSensorSetting = InertiaSensorSetting(Index)
 GetString_Exit:
         On Error Resume Next
         Exit Function
 GetString_Error:
-        gErrObj.Add((Err.Number.ToString), , , , Today, TimeOfDay, , "clsAltCommConfiguration", "GetFunctionType", , , , , gWarningLevel)
+        gErrObj.Add(Err.Number.ToString, , , , Today, TimeOfDay, , "clsAltCommConfiguration", "GetFunctionType", , , , , gWarningLevel)
 
         With gErrObj
             .AddlText = ""

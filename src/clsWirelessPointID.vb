@@ -13,23 +13,23 @@ Friend Class clsWirelessPointID
             On Error GoTo ErrHandler
 
             Dim vRetData As Object
-            Dim clsPegObj As clsPegObj
+            Dim PegObj As clsPegObj
             Dim iNewItem As Short
 
-            clsPegObj = New clsPegObj
+            PegObj = New clsPegObj
             ' ItemNo 52, 53 and 54 map to items 4, 8 and 9, and any other value maps to 0.
             iNewItem = GetItemno(pp.ItemNo)
 
             If iNewItem = 4 Then
                 ' Point IDs start at parameter 353, the same block CheckDupPoints scans (353 to
                 ' 384).
-                vRetData = clsPegObj.GetParameterValue(iNewItem, 0, pp.SubItemNo + 353, PifData, pif)
+                vRetData = PegObj.GetParameterValue(iNewItem, 0, pp.SubItemNo + 353, PifData, pif)
             ElseIf iNewItem = 8 And pp.SubItemNo = 18 Then
                 ' Sub-item 18 of item 8 is read from item 1 parameter 56, the value CheckDupSystem
                 ' compares.
-                vRetData = clsPegObj.GetParameterValue(1, 0, 56, PifData, pif)
+                vRetData = PegObj.GetParameterValue(1, 0, 56, PifData, pif)
             Else
-                vRetData = clsPegObj.GetParameterValue(iNewItem, 0, pp.SubItemNo, PifData, pif)
+                vRetData = PegObj.GetParameterValue(iNewItem, 0, pp.SubItemNo, PifData, pif)
             End If
 
             _IParamType_Value = vRetData
@@ -37,7 +37,7 @@ Friend Class clsWirelessPointID
 
 GetValue_Exit:
             On Error Resume Next
-            clsPegObj = Nothing
+            PegObj = Nothing
             Exit Property
 
 ' On error the property returns Nothing.
@@ -88,14 +88,14 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim ctr As Integer
         Dim vData As Object
-        Dim clsPegObj As clsPegObj
+        Dim PegObj As clsPegObj
         Dim CheckData As Boolean
 
-        clsPegObj = New clsPegObj
+        PegObj = New clsPegObj
         CheckData = False
 
         For ctr = 0 To 31
-            vData = clsPegObj.GetParameterValue(4, 0, ctr + 353, PifData, pif)
+            vData = PegObj.GetParameterValue(4, 0, ctr + 353, PifData, pif)
             ' A zero ID never counts as a duplicate. And evaluates both sides, so a value that
             ' fails conversion raises an error even when the ID is zero.
             If CDbl(CStr(vData)) = Val(vRetData) And vRetData <> 0 Then
@@ -107,7 +107,7 @@ ErrHandler:
 
 CheckPResult_Exit:
         On Error Resume Next
-        clsPegObj = Nothing
+        PegObj = Nothing
         Exit Function
 
 ' Any error ends the check with False, even after a match, so it reads as no duplicate.
@@ -125,15 +125,15 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim ctr As Integer
         Dim vData As Object
-        Dim clsPegObj As clsPegObj
+        Dim PegObj As clsPegObj
         Dim CheckData As Boolean
 
-        clsPegObj = New clsPegObj
+        PegObj = New clsPegObj
         CheckData = False
 
         ' Output IDs are parameters 19 to 26 of item 8.
         For ctr = 19 To 26
-            vData = clsPegObj.GetParameterValue(8, 0, ctr, PifData, pif)
+            vData = PegObj.GetParameterValue(8, 0, ctr, PifData, pif)
             If CDbl(CStr(vData)) = Val(vRetData) And vRetData <> 0 Then
                 CheckData = True
             End If
@@ -143,7 +143,7 @@ ErrHandler:
 
 CheckOutput_Exit:
         On Error Resume Next
-        clsPegObj = Nothing
+        PegObj = Nothing
         Exit Function
 
 ErrHandler:
@@ -159,14 +159,14 @@ ErrHandler:
     Public Function CheckDupSystem(ByVal pp As clsPParam, ByVal PifData() As Byte, ByVal pif As clsPif, ByVal vRetData As Object) As Boolean
         On Error GoTo ErrHandler
         Dim vData As Object
-        Dim clsPegObj As clsPegObj
+        Dim PegObj As clsPegObj
         Dim CheckData As Boolean
 
-        clsPegObj = New clsPegObj
+        PegObj = New clsPegObj
         CheckData = False
 
         ' Only the single system-level ID is compared.
-        vData = clsPegObj.GetParameterValue(1, 0, 56, PifData, pif)
+        vData = PegObj.GetParameterValue(1, 0, 56, PifData, pif)
         If CDbl(CStr(vData)) = Val(vRetData) And vRetData <> 0 Then
             CheckData = True
         End If
@@ -175,7 +175,7 @@ ErrHandler:
 
 CheckSystem_Exit:
         On Error Resume Next
-        clsPegObj = Nothing
+        PegObj = Nothing
         Exit Function
 
 ErrHandler:
@@ -192,15 +192,15 @@ ErrHandler:
         On Error GoTo ErrHandler
         Dim ctr As Integer
         Dim vData As Object
-        Dim clsPegObj As clsPegObj
+        Dim PegObj As clsPegObj
         Dim CheckData As Boolean
 
-        clsPegObj = New clsPegObj
+        PegObj = New clsPegObj
         CheckData = False
 
         ' User IDs are parameters 1 to 23 of item 9.
         For ctr = 1 To 23
-            vData = clsPegObj.GetParameterValue(9, 0, ctr, PifData, pif)
+            vData = PegObj.GetParameterValue(9, 0, ctr, PifData, pif)
             If CDbl(CStr(vData)) = Val(vRetData) And vRetData <> 0 Then
                 CheckData = True
             End If
@@ -210,7 +210,7 @@ ErrHandler:
 
 CheckSystem_Exit:
         On Error Resume Next
-        clsPegObj = Nothing
+        PegObj = Nothing
         Exit Function
 
 ErrHandler:
